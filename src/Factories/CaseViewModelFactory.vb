@@ -1,4 +1,4 @@
-Imports Microsoft.Practices.Unity
+Imports Unity, Unity.Resolution
 Imports StrikeRisk.Infrastructure.Localisation
 Imports StrikeRisk.Modules.Core.ViewModels
 Imports StrikeRisk.BusinessObjects.Models
@@ -19,11 +19,11 @@ Namespace Factories
         ''' ICaseViewModel, or the override is not applied.
         ''' </summary>
         Public Function CreateCaseViewModel(SRCase As SRCase) As ICaseViewModel Implements ICaseViewModelFactory.CreateCaseViewModel
-            Dim resolverOverride = New CompositeResolverOverride()
+            Dim resolverOverride = New List(Of ResolverOverride)()
             resolverOverride.Add(New ParameterOverride("SRCase", SRCase))
 
             ' A new child container is created on every call and is not kept here.
-            Return _Container.CreateChildContainer().Resolve(Of ICaseViewModel)(resolverOverride)
+            Return _Container.CreateChildContainer().Resolve(Of ICaseViewModel)(resolverOverride.ToArray())
         End Function
     End Class
 End Namespace

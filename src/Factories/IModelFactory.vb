@@ -15,13 +15,13 @@ Public Interface IModelFactory
 	ReadOnly Property LineSectionBuilder As ILineSectionBuilder
 	''' <summary>
 	''' Every Create method takes the standard as an optional argument that defaults to
-	''' SR_STANDARD.NONE.
+	''' SR_STANDARD.EN_62305_2, as ModelFactory declares.
 	''' </summary>
-	Function CreateProject(ByVal Optional Standard As SR_STANDARD = SR_STANDARD.NONE) As SRProject
-	Function CreateStructure(ByVal Optional Standard As SR_STANDARD = SR_STANDARD.NONE) As SRStructure
-	Function CreateLine(ByVal Optional Standard As SR_STANDARD = SR_STANDARD.NONE) As SRLine
-	Function CreateZone(ByVal Optional Standard As SR_STANDARD = SR_STANDARD.NONE) As SRZone
-	Function CreateCase(ByVal Optional Standard As SR_STANDARD = SR_STANDARD.NONE) As SRCase
-	Function CreateLineSection(ByVal Optional Standard As SR_STANDARD = SR_STANDARD.NONE) As SRLineSection
+	Function CreateProject(ByVal Optional Standard As SR_STANDARD = SR_STANDARD.EN_62305_2) As SRProject
+	Function CreateStructure(ByVal Optional Standard As SR_STANDARD = SR_STANDARD.EN_62305_2) As SRStructure
+	Function CreateLine(ByVal Optional Standard As SR_STANDARD = SR_STANDARD.EN_62305_2) As SRLine
+	Function CreateZone(ByVal Optional Standard As SR_STANDARD = SR_STANDARD.EN_62305_2) As SRZone
+	Function CreateCase(ByVal Optional Standard As SR_STANDARD = SR_STANDARD.EN_62305_2) As SRCase
+	Function CreateLineSection(ByVal Optional Standard As SR_STANDARD = SR_STANDARD.EN_62305_2) As SRLineSection
 End Interface
 End Namespace

@@ -1,6 +1,6 @@
 Imports StrikeRisk.Modules.Core.ViewModels
 Imports StrikeRisk.BusinessObjects.Models
-Imports Microsoft.Practices.Unity
+Imports Unity, Unity.Resolution
 
 Namespace Factories
     Public Class LineSectionViewModelFactory

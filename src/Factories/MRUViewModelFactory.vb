@@ -1,5 +1,5 @@
 Imports StrikeRisk.Modules.Core.ViewModels
-Imports Microsoft.Practices.Unity
+Imports Unity, Unity.Resolution
 
 Namespace Factories
     Public Class MRUViewModelFactory

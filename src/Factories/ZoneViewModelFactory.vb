@@ -1,7 +1,7 @@
 Imports StrikeRisk.Modules.Core.ViewModels
 Imports StrikeRisk.BusinessObjects.Models
 Imports StrikeRisk.BusinessObjects.Buider
-Imports Microsoft.Practices.Unity
+Imports Unity, Unity.Resolution
 
 Namespace Factories
     Public Class ZoneViewModelFactory

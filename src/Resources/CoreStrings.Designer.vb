@@ -1,4 +1,4 @@
-Namespace Resources
+Namespace Global.StrikeRisk.Resources
     
     '''<summary>
     '''  A strongly-typed resource class, for looking up localized strings, etc.

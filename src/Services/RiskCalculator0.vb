@@ -15,7 +15,7 @@ Namespace Services
     Public Sub New(SRDataRepository As ISRDataRepository)
       _SRDataRepository = SRDataRepository
     End Sub
-    Public ReadOnly Property SRDataRepository As ISRDataRepository
+    Public ReadOnly Property SRDataRepository As ISRDataRepository Implements IRiskCalculator.SRDataRepository
 
       Get
         Return _SRDataRepository
@@ -226,7 +226,7 @@ Namespace Services
       Return Nt_
     End Function
 
-    Public Function PA(p As SRProtection) As Double
+    Public Function PA(p As SRProtection) As Double Implements IRiskCalculator.PA
       ' Product of four reduction factors. Physical restrictions set PAe to 0 and so PA to 0,
       ' whatever else is set. Example: insulation plus warning notices give 0.01 * 1 * 0.1 * 1 =
       ' 0.001.
@@ -234,7 +234,7 @@ Namespace Services
       Return PA_
     End Function
 
-    Public Function PAb(p As SRProtection) As Double
+    Public Function PAb(p As SRProtection) As Double Implements IRiskCalculator.PAb
       Dim PAb_ As Double
       If p.InsulationOfExposedConductor = True Then
         PAb_ = 0.01
@@ -244,7 +244,7 @@ Namespace Services
       Return PAb_
     End Function
 
-    Public Function PAc(p As SRProtection) As Double
+    Public Function PAc(p As SRProtection) As Double Implements IRiskCalculator.PAc
       Dim Pac_ As Double
       If p.EffectiveSoilEquipotentialization = True Then
         Pac_ = 0.01
@@ -254,7 +254,7 @@ Namespace Services
       Return Pac_
     End Function
 
-    Public Function PAd(p As SRProtection) As Double
+    Public Function PAd(p As SRProtection) As Double Implements IRiskCalculator.PAd
       Dim PAd_ As Double
       If p.WarningNotices = True Then
         PAd_ = 0.1
@@ -264,7 +264,7 @@ Namespace Services
       Return PAd_
     End Function
 
-    Public Function PAe(p As SRProtection) As Double
+    Public Function PAe(p As SRProtection) As Double Implements IRiskCalculator.PAe
       Dim PAe_ As Double
       If p.PhysicalRestrictions = True Then
         PAe_ = 0
@@ -436,7 +436,7 @@ Namespace Services
 #Region "RM"
 
 
-    Public Function NM(s As SRStructure) As Double
+    Public Function NM(s As SRStructure) As Double Implements IRiskCalculator.NM
       Dim NM_ As Double
       If IsNothing(s.SRCase) Then
         Return 0
@@ -449,7 +449,7 @@ Namespace Services
 #End Region
 
 #Region "PM"
-    Public Function PM(z As SRZone) As Double
+    Public Function PM(z As SRZone) As Double Implements IRiskCalculator.PM
       Dim pm_ As Double
       Dim seed As Double = 1
       ' Combines the per-line probabilities as 1 - product of (1 - PM(z, line)). Example: lines at
@@ -459,7 +459,7 @@ Namespace Services
       Return pm_
     End Function
 
-    Public Function PM(z As SRZone, l As SRLine) As Double
+    Public Function PM(z As SRZone, l As SRLine) As Double Implements IRiskCalculator.PM
       Dim Pm_ As Double
       ' Takes the smaller of PSPDc and the PMS curve. KMS is evaluated again inside each PMS call.
       If l.PSPDc < PMS(z, l) Then
@@ -472,7 +472,7 @@ Namespace Services
     End Function
 
 #Region "PMS"
-    Public Function KMS(z As SRZone, l As SRLine) As Double
+    Public Function KMS(z As SRZone, l As SRLine) As Double Implements IRiskCalculator.KMS
       Dim KMS_ As Double
       ' The factors are multiplied, so any zero factor forces KMS to 0 and PMS to its 0.0001
       ' floor.
@@ -484,7 +484,7 @@ Namespace Services
     ''' neighbouring bands meet at the shared bound: 0.07 gives 0.5 from both sides, and 0.15 gives
     ''' 0.9. Example: KMS 0.05 gives 11.429 * 0.05 - 0.3 = 0.271.
     ''' </summary>
-    Public Function PMS(z As SRZone, l As SRLine) As Double
+    Public Function PMS(z As SRZone, l As SRLine) As Double Implements IRiskCalculator.PMS
       Dim PMS_ As Double
       Dim v1 As Double = KMS(z, l)
       ' Above 0.15 the curve keeps rising and is not capped, so KMS 0.5 gives 1.04. PM(z, l) then
@@ -544,7 +544,7 @@ Namespace Services
     ''' This is Double division, so a UW of zero yields positive infinity rather than an exception.
     ''' Example: UW 2.5 gives 1.5 / 2.5 = 0.6.
     ''' </summary>
-    Public Function KS4(l As SRLine) As Double
+    Public Function KS4(l As SRLine) As Double Implements IRiskCalculator.KS4
       Dim KS4_ As Double
       KS4_ = 1.5 / l.UW
       Return KS4_
@@ -554,7 +554,7 @@ Namespace Services
     ''' is pi * 250 squared. L and T shapes use the same rectangle formula. Example 40 x 20: 800 +
     ''' 20,000 + 10,000 + 196,350, about 227,150.
     ''' </summary>
-    Public Function Am(s As SRStructure) As Double
+    Public Function Am(s As SRStructure) As Double Implements IRiskCalculator.Am
       Dim Am_ As Double
       Select Case s.Shape
         Case StructureShape.rctangular, StructureShape.LShape, StructureShape.TShape

@@ -280,6 +280,7 @@ Namespace ViewModels
         ''' </summary>
         Private Async Sub UpdateView(Optional InitaliseTable As Boolean = False)
             Await UpdateValuesAsync(InitaliseTable)
+            RaiseEvent ValuesUpdated()
         End Sub
 
         Private Async Function UpdateValuesAsync(Optional InitaliseTable As Boolean = False) As Task(Of Integer)

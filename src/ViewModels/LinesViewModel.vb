@@ -4,6 +4,7 @@ Imports StrikeRisk.Infrastructure.Services
 Imports StrikeRisk.Modules.Core.Factories
 Imports StrikeRisk.Infrastructure.Commands
 Imports StrikeRisk.Resources
+Imports StrikeRisk.Resources.Enums
 Imports Prism.Commands
 Imports StrikeRisk.Infrastructure.Localisation
 Imports StrikeRisk.Infrastructure.Helpers

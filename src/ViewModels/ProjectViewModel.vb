@@ -65,7 +65,7 @@ Namespace ViewModels
         Private _ProjectViewModel_CopyOf As String
 
         Private ReadOnly _ScopedRegionManager As IRegionManager
-        Private ReadOnly _Container As Microsoft.Practices.Unity.IUnityContainer
+        Private ReadOnly _Container As Unity.IUnityContainer
 
 #End Region ' Declarations
 
@@ -83,7 +83,7 @@ Namespace ViewModels
                        ByVal ResourceManagerService As IResourceManagerService,
                        ByVal MRUService As IMRUService,
                        ByVal SettingsService As Interfaces.ISettingsService,
-                       ByVal Container As Microsoft.Practices.Unity.IUnityContainer)
+                       ByVal Container As Unity.IUnityContainer)
             _Container = Container
             ' Services
             _EventAggregator = EventAggregator

@@ -9,6 +9,7 @@ Imports StrikeRisk.Infrastructure.Localisation
 Imports System.Collections.Specialized
 Imports StrikeRisk.DAL
 Imports MonitoredUndo
+Imports StrikeRisk.Resources.Enums
 
 Namespace ViewModels
 
