@@ -1,14 +1,13 @@
-Imports StrikeRisk.BusinessObjects.Buider
-Imports StrikeRisk.BusinessObjects.Models
-Imports StrikeRisk.DAL
+Imports System.IO
+Imports StrikeRisk.BusinessObjects.Serialization
 Imports StrikeRisk.DAL.Services
-Imports StrikeRisk.Infrastructure.Localisation
-Imports StrikeRisk.Modules.Core.Factories
+Imports StrikeRisk.Modules.Core.ViewModels
 Imports StrikeRisk.Resources.Enums
 
 Namespace Global.StrikeRisk.Tests
 
     Public Class DALTests
+        Inherits TestProgram
 
         Private ReadOnly _Repository As New SRDataRepository()
 
@@ -23,7 +22,7 @@ Namespace Global.StrikeRisk.Tests
             Dim minimumRows As New Dictionary(Of String, Integer) From {
                 {"ServiceLineDensityValues", 1}, {"StructureShieldValues", 9}, {"LightningProtectionSystem", 5},
                 {"LocationRelativeToSurroundings", 1}, {"InternalWiringType", 1}, {"ConnectedEquipmentWithstand", 1},
-                {"IncomingLineType", 1}, {"IncomingLineShielding", 1}, {"TypeOfServiceToTheStructure", 2},
+                {"LineLocationRelativeToSurroundings", 4}, {"IncomingLineType", 1}, {"IncomingLineShielding", 1}, {"TypeOfServiceToTheStructure", 2},
                 {"PresenceOfTransformer", 1}, {"FlashDensityInputMode", 2}, {"ZoneLocation", 2},
                 {"TypeOfSoilOrFloor", 1}, {"RiskOfFireOrPhysicalDamage", 5}, {"FireProtectionSystem", 1},
                 {"ShieldAtZoneBoundary", 7}, {"L1DueToSpecialHazard", 1}, {"L1DueToStepAndTouchVoltage", 1},
@@ -35,7 +34,6 @@ Namespace Global.StrikeRisk.Tests
             For Each standard In {0, 1}
                 Dim tables = minimumRows.ToList()
                 tables.Add(New KeyValuePair(Of String, Integer)("TableB3", If(standard = 0, 10, 6)))
-                If standard = 0 Then tables.Add(New KeyValuePair(Of String, Integer)("LineLocationRelativeToSurroundings", 1))
                 For Each entry In tables
                     Dim table = _Repository.GetSRTable(standard, entry.Key)
                     If table Is Nothing OrElse table.SRTableRows.Count < entry.Value Then
@@ -49,19 +47,12 @@ Namespace Global.StrikeRisk.Tests
             Assert.Empty(missing)
         End Sub
 
-        <Fact>
-        Public Sub ATableAStandardLacksGivesNothing()
-            Assert.Null(_Repository.GetSRTable(1, "LineLocationRelativeToSurroundings"))
-            Assert.NotNull(_Repository.GetSRTable(0, "LineLocationRelativeToSurroundings"))
-            Assert.Null(_Repository.GetSRTable(0, "NoSuchTable"))
-        End Sub
-
         ''' <summary>
         ''' The rows are the same objects on every call, as the views select a row of the list
-        ''' they were given.
+        ''' they were given; a table or row that is not there gives nothing.
         ''' </summary>
         <Fact>
-        Public Sub RowAndValueFromIndexAreTheRowAtThatIndex()
+        Public Sub LookupsGiveTheRowAtTheIndexAndNothingForWhatIsMissing()
             Dim row = _Repository.GetSRTable(0, "RiskOfFireOrPhysicalDamage").GetRowFromIndex(3)
 
             Assert.Same(_Repository.GetSRTable(0, "RiskOfFireOrPhysicalDamage").SRTableRows(3), row)
@@ -70,6 +61,8 @@ Namespace Global.StrikeRisk.Tests
             Assert.Equal(0.01, _Repository.GetValueFromIndex(1, "TableB3", 4))
             Assert.Null(_Repository.GetSRTable(0, "TableB3").GetRowFromIndex(10))
             Assert.Throws(Of ArgumentOutOfRangeException)(Function() _Repository.GetValueFromIndex(1, "TableB3", 6))
+            Assert.Null(_Repository.GetSRTable(SR_STANDARD.NONE, "LineLocationRelativeToSurroundings"))
+            Assert.Null(_Repository.GetSRTable(0, "NoSuchTable"))
         End Sub
 
         ''' <summary>
@@ -88,53 +81,30 @@ Namespace Global.StrikeRisk.Tests
             Assert.False(_Repository.GetSRTable(0, "L1DueToFireOrPhysicalDamage").SRTableRows(39).UserSpecified)
         End Sub
 
-        Private Class KeyResources
-            Implements IResourceManagerService
-            Public Function GetResourceString(ResourceSet As String, Key As String) As String Implements IResourceManagerService.GetResourceString
-                Return Key
-            End Function
-        End Class
-
         ''' <summary>
-        ''' Builds zones with risk of fire row 3 and the user-specified L1 fire row 38, each with a
-        ''' value of its own that is not the table's.
+        ''' An opened project takes its coefficients from the tables at its stored indexes, but keeps
+        ''' the value of a user-specified row.
         ''' </summary>
-        Private Class ChosenRowsZoneBuilder
-            Implements IZoneBuilder
-            Private ReadOnly _ZoneBuilder As New ZoneBuilder()
-            Public Sub Reset(Optional Standard As SR_STANDARD = SR_STANDARD.EN_62305_2) Implements IZoneBuilder.Reset
-                _ZoneBuilder.Reset(Standard)
-            End Sub
-            Public Function withIdentification(Identification As String) As IZoneBuilder Implements IZoneBuilder.withIdentification
-                _ZoneBuilder.withIdentification(Identification)
-                Return Me
-            End Function
-            Public Function build() As SRZone Implements IZoneBuilder.build
-                Dim zone = _ZoneBuilder.build()
-                zone.RiskOfFireOrPhysicalDamage = 3 : zone.rf = 0.77
-                zone.L1DueToFireOrPhysicalDamage = 38 : zone.Lf1 = 0.33
-                Return zone
-            End Function
-        End Class
+        <Fact>
+        Public Sub OpeningTakesCoefficientsFromTheTablesAtTheStoredIndexes()
+            Dim c = NewProject().SRProject.Cases(0)
+            With c.Zones(0)
+                .RiskOfFireOrPhysicalDamage = 3 : .rf = 0.77
+                .L1DueToFireOrPhysicalDamage = 38 : .Lf1 = 0.33
+            End With
+            c.Structures(0).Cd = 0.7
+            c.Lines(0).Cdc = 0.7
+            Dim file = Path.Combine(Folder, "Chosen rows.srpx")
+            Assert.True(New ProjectXmlSerializer().Serialize(c.SRProject, file))
 
-        ''' <summary>
-        ''' The builders store index 0 for the locations: Cd and, where the standard has the line
-        ''' location table, Cdc come from row 0 (0.25); standard 1 lacks it, so Cdc keeps the
-        ''' builder's 1.
-        ''' </summary>
-        <Theory>
-        <InlineData(0, 0.25)>
-        <InlineData(1, 1.0)>
-        Public Sub CreateProjectTakesCoefficientsFromTheTablesAtTheStoredIndexes(standard As Integer, expectedCdc As Double)
-            Dim factory As New ModelFactory(New ProjectBuilder(), New CaseBuilder(), New StructureBuilder(), New LineBuilder(),
-                                            New ChosenRowsZoneBuilder(), New LineSectionBuilder(), New KeyResources(), _Repository)
+            Boot.CoreViewModel.TryOpenProject(file)
 
-            Dim c = factory.CreateProject(CType(standard, SR_STANDARD)).Cases(0)
-
-            Assert.Equal(0.1, c.Zones(0).rf)
-            Assert.Equal(0.33, c.Zones(0).Lf1)
-            Assert.Equal(0.25, c.Structures(0).Cd)
-            Assert.Equal(expectedCdc, c.Lines(0).Cdc)
+            Dim opened = CType(ActiveView, IProjectViewModel).SRProject.Cases(0)
+            Assert.NotSame(c, opened)
+            Assert.Equal(0.1, opened.Zones(0).rf)
+            Assert.Equal(0.33, opened.Zones(0).Lf1)
+            Assert.Equal(0.25, opened.Structures(0).Cd)
+            Assert.Equal(0.25, opened.Lines(0).Cdc)
         End Sub
 
     End Class

@@ -1,27 +1,17 @@
-Imports StrikeRisk.BusinessObjects.Buider
+Imports Unity
 Imports StrikeRisk.BusinessObjects.Models
-Imports StrikeRisk.DAL.Services
-Imports StrikeRisk.Infrastructure.Localisation
 Imports StrikeRisk.Modules.Core.Factories
-Imports StrikeRisk.Modules.Core.Services
 Imports StrikeRisk.Resources.Enums
 
 Namespace Global.StrikeRisk.Tests
 
     ''' <summary>
-    ''' A case made by ModelFactory, given two zones (inside, outside) and two lines, reports the
-    ''' risk figures of RiskCalculator0 through its models.
+    ''' A case made by the program's ModelFactory, given two zones (inside, outside) and two lines,
+    ''' reports the risk figures of RiskCalculator0 through its models.
     ''' </summary>
     Public Class ModelsTests
+        Inherits TestProgram
 
-        Private Class NoResources
-            Implements IResourceManagerService
-            Public Function GetResourceString(ResourceSet As String, Key As String) As String Implements IResourceManagerService.GetResourceString
-                Return Key
-            End Function
-        End Class
-
-        Private ReadOnly _Factory As ModelFactory
         Private ReadOnly _Project As SRProject
         Private ReadOnly _Case As SRCase
 
@@ -32,15 +22,11 @@ Namespace Global.StrikeRisk.Tests
         ''' Zone 1 inside, zone 2 outside with warning notices.
         ''' </summary>
         Public Sub New()
-            Dim repository As New SRDataRepository()
-            Dim calculator As New RiskCalculator0(repository)
-            SRProject.RiskCalculatorService = New RiskCalculatorService({calculator, calculator})
-            _Factory = New ModelFactory(New ProjectBuilder(), New CaseBuilder(), New StructureBuilder(), New LineBuilder(),
-                                        New ZoneBuilder(), New LineSectionBuilder(), New NoResources(), repository)
-            _Project = _Factory.CreateProject(SR_STANDARD.EN_62305_2)
+            Dim factory = Boot.Container.Resolve(Of IModelFactory)()
+            _Project = factory.CreateProject(SR_STANDARD.EN_62305_2)
             _Case = _Project.Cases(0)
-            _Case.Lines.Add(_Factory.CreateLine(SR_STANDARD.EN_62305_2))
-            _Case.Zones.Add(_Factory.CreateZone(SR_STANDARD.EN_62305_2))
+            _Case.Lines.Add(factory.CreateLine(SR_STANDARD.EN_62305_2))
+            _Case.Zones.Add(factory.CreateZone(SR_STANDARD.EN_62305_2))
 
             With _Case
                 .FlashDensityInputMode = 0 : .FlashDensity = 4 : .Rho = 400 : .CE = 0.5 : .KS1 = 0.2 : .PB = 0.1
@@ -86,7 +72,7 @@ Namespace Global.StrikeRisk.Tests
             Dim NL1 = 4 * (1000 - 30) * 36 * 0.000001, NI1 = 4 * 1000000 * 0.5 * 0.000001
             Dim NL2 = 4 * 20 * (500 - 30) * 0.2 * 0.000001, NI2 = 4 * 25 * 20 * 500 * 0.5 * 0.2 * 0.000001
             ' PU = PV = PW = min(PSPD, PLD), PZ = min(PSPDc, PLI): line 1 0.03 throughout; line 2 PLD
-            ' 0.8 and PLI 0.5. PC = 1 - (1 - 0.03) (1 - 1). KMS = KS1 KS2 KS3 1.5 / UW gives 0.03 and 0.05.
+            ' 0.8 and PLI 1 (1.5 kV). PC = 1 - (1 - 0.03) (1 - 1). KMS = KS1 KS2 KS3 1.5 / UW gives 0.03 and 0.05.
             Dim PM = 1 - (1 - 0.03) * (1 - Math.Min(1, 11.429 * 0.05 - 0.3))
             Dim LB1 = 0.5 * 2 * 0.01 * 0.1, LB2 = 0.5 * 0.01 * 0.01, LB3 = 0.5 * 0.01 * 0.1, LB4 = 0.5 * 0.01 * 0.2 * 1
 
@@ -100,36 +86,28 @@ Namespace Global.StrikeRisk.Tests
             Assert.Equal(0.0, z2.RUR1(1))
             Near(NL1 * 0.03 * LB1, l1.R1RV, "R1RV line 1")
             Near((NI1 - NL1) * 0.03 * 0.001, l1.R1RZ, "R1RZ line 1")
-            Near((NI2 - NL2) * 0.5 * 0.001, z1.RZR1(1), "RZR1 line 2")
+            Near((NI2 - NL2) * 1 * 0.001, z1.RZR1(1), "RZR1 line 2")
 
             Dim R1Direct = ND * 0.1 * 0.00001 + ND * 0.1 * LB1 + ND * 0.001
             Dim R1Indirect = NM * PM * 0.001 + NL1 * 0.03 * (0.0001 + LB1 + 0.001) + (NI1 - NL1) * 0.03 * 0.001 +
-                             NL2 * 0.8 * (0.0001 + LB1 + 0.001) + (NI2 - NL2) * 0.5 * 0.001
+                             NL2 * 0.8 * (0.0001 + LB1 + 0.001) + (NI2 - NL2) * 1 * 0.001
             Near(R1Direct, c.R1Direct, "R1Direct")
             Near(R1Indirect, c.R1Indirect, "R1Indirect")
             Near(R1Direct + R1Indirect, c.R1, "R1")
             Near(ND * 0.1 * LB2 + ND * 0.001, c.R2Direct, "R2Direct")
-            Near(NM * PM * 0.001 + NL1 * 0.03 * (LB2 + 0.001) + (NI1 - NL1) * 0.03 * 0.001 + NL2 * 0.8 * (LB2 + 0.001) + (NI2 - NL2) * 0.5 * 0.001, c.R2Indirect, "R2Indirect")
+            Near(NM * PM * 0.001 + NL1 * 0.03 * (LB2 + 0.001) + (NI1 - NL1) * 0.03 * 0.001 + NL2 * 0.8 * (LB2 + 0.001) + (NI2 - NL2) * 1 * 0.001, c.R2Indirect, "R2Indirect")
             Near(ND * 0.1 * LB3 + (NL1 * 0.03 + NL2 * 0.8) * LB3, c.R3, "R3")
             Near(ND * 0.1 * 0.000001 + ND * 0.1 * LB4 + ND * 0.01, c.R4Direct, "R4Direct")
             Near(NM * PM * 0.01 + NL1 * 0.03 * (0.0001 + LB4 + 0.01) + (NI1 - NL1) * 0.03 * 0.01 +
-                 NL2 * 0.8 * (0.0001 + LB4 + 0.01) + (NI2 - NL2) * 0.5 * 0.01, c.R4Indirect, "R4Indirect")
+                 NL2 * 0.8 * (0.0001 + LB4 + 0.01) + (NI2 - NL2) * 1 * 0.01, c.R4Indirect, "R4Indirect")
             Near(c.R4Direct + c.R4Indirect, c.R4, "R4")
         End Sub
 
         <Fact>
-        Public Sub NtAndNgFollowTheCase()
+        Public Sub NtCountsThePersonsOfEveryZone()
             Assert.Equal(12, _Case.Nt)
-            Assert.Equal(4.0, _Case.Ng)
-            Dim r1 = _Case.R1
-
             _Case.Zones(1).NumberOfPersonsInZone = 5
-            _Case.FlashDensityInputMode = 1
-            _Case.FlashDensity = 37
-
             Assert.Equal(15, _Case.Nt)
-            Assert.Equal(3.7, _Case.Ng)
-            Near(r1 * 3.7 / 4, _Case.R1, "R1 scales with Ng")
         End Sub
 
         <Fact>

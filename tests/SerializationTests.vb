@@ -4,7 +4,6 @@ Imports StrikeRisk.BusinessObjects.Models
 Imports StrikeRisk.BusinessObjects.Serialization
 Imports StrikeRisk.Infrastructure.Localisation
 Imports StrikeRisk.Infrastructure.Services
-Imports StrikeRisk.Modules.Core
 Imports StrikeRisk.Modules.Core.Factories
 Imports StrikeRisk.Modules.Core.Services
 Imports StrikeRisk.Modules.Core.ViewModels
@@ -13,75 +12,34 @@ Imports StrikeRisk.Resources.Enums
 Namespace Global.StrikeRisk.Tests
 
     Public Class SerializationTests
-        Implements IDisposable
-
-        Private ReadOnly _Folder As String = Path.Combine(Path.GetTempPath(), "StrikeRiskSerializationTests", Guid.NewGuid().ToString("N"))
-        Private ReadOnly _SettingsFilePath As String = SettingsService.FilePath
-        Private ReadOnly _MRUFilePath As String = MRUService.FilePath
-        Private ReadOnly _MessageBox As New MessageBoxAnswer
-        Private ReadOnly _SaveDialog As New SaveFileDialogAnswer
-        Private ReadOnly _Boot As Bootstrapper
-
-        Public Sub New()
-            Directory.CreateDirectory(_Folder)
-            SettingsService.FilePath = Path.Combine(_Folder, "Settings.xml")
-            MRUService.FilePath = Path.Combine(_Folder, "RecentFiles.xml")
-            _Boot = New Bootstrapper(MessageBoxService:=_MessageBox, SaveFileDialogService:=_SaveDialog)
-            _Boot.Run()
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            SettingsService.FilePath = _SettingsFilePath
-            MRUService.FilePath = _MRUFilePath
-            Directory.Delete(_Folder, True)
-        End Sub
-
-        Private Class MessageBoxAnswer
-            Implements IMessageBoxService
-            Public ReadOnly Captions As New List(Of String)
-            Public Function Show(Message As String, Caption As String, Button As GenericMessageBoxButton, Optional Icon As GenericMessageBoxIcon = GenericMessageBoxIcon.None) As GenericMessageBoxResult Implements IMessageBoxService.Show
-                Captions.Add(Caption)
-                Return GenericMessageBoxResult.No
-            End Function
-        End Class
-
-        Private Class SaveFileDialogAnswer
-            Implements ISaveFileDialogService
-            Public Answer As String = ""
-            Public Function Show(Title As String, Filter As String, Optional FileName As String = "") As String Implements ISaveFileDialogService.Show
-                Return Answer
-            End Function
-        End Class
-
-        Private ReadOnly Property ActiveView As Object
-            Get
-                Return _Boot.RegionManager.Regions("ApplicationRegion").ActiveViews.Single()
-            End Get
-        End Property
+        Inherits TestProgram
 
         Private Function CoreString(key As String) As String
-            Return _Boot.Container.Resolve(Of IResourceManagerService)().GetResourceString("CoreStrings", key)
+            Return Boot.Container.Resolve(Of IResourceManagerService)().GetResourceString("CoreStrings", key)
         End Function
 
         Private Function SavedText(project As SRProject) As String
-            Dim file = Path.Combine(_Folder, Guid.NewGuid().ToString("N") & ".srpx")
+            Dim file = Path.Combine(Folder, Guid.NewGuid().ToString("N") & ".srpx")
             Assert.True(New ProjectXmlSerializer().Serialize(project, file))
             Return IO.File.ReadAllText(file)
         End Function
 
         <Fact>
         Public Sub ProjectSavedAsOpensAgainWithTheSameCasesValuesAndRisks()
-            _Boot.CoreViewModel.TryNewProject(CStr(SR_STANDARD.EN_62305_2))
-            Dim saved As SRProject = CType(ActiveView, IProjectViewModel).SRProject
-            saved.Cases.Add(_Boot.Container.Resolve(Of IModelFactory)().CreateCase(SR_STANDARD.EN_62305_2))
+            Dim project = NewProject()
+            Dim saved As SRProject = project.SRProject
+            ' An edit through the view models: once saved, opening another project asks nothing.
+            project.CaseViewModels(0).GeneralViewModel.CaseName = "First"
+            saved.Cases.Add(Boot.Container.Resolve(Of IModelFactory)().CreateCase(SR_STANDARD.EN_62305_2))
             saved.Cases(1).CaseName = "Second"
             saved.Cases(1).FlashDensity = 4.2
             saved.Cases(1).Zones(0).Identification = "Office"
             saved.Cases(1).Zones(0).LOSS1.Np = 12
-            _SaveDialog.Answer = Path.Combine(_Folder, "Saved.srpx")
+            SaveAnswer = Path.Combine(Folder, "Saved.srpx")
 
-            _Boot.GlobalCommands.SaveAsCommand.Execute(Nothing)
-            _Boot.CoreViewModel.TryOpenProject(_SaveDialog.Answer)
+            Boot.GlobalCommands.SaveAsCommand.Execute(Nothing)
+            Assert.Equal(SaveAnswer, saved.Path)
+            Boot.CoreViewModel.TryOpenProject(SaveAnswer)
 
             Dim opened As SRProject = CType(ActiveView, IProjectViewModel).SRProject
             Assert.NotSame(saved, opened)
@@ -95,20 +53,20 @@ Namespace Global.StrikeRisk.Tests
                 Assert.Equal(saved.Cases(i).R3, opened.Cases(i).R3)
                 Assert.Equal(saved.Cases(i).R4, opened.Cases(i).R4)
             Next
-            Assert.Equal(_SaveDialog.Answer, _Boot.Container.Resolve(Of IMRUService)().MRUList.First())
-            Assert.Empty(_MessageBox.Captions)
+            Assert.Equal(SaveAnswer, Boot.Container.Resolve(Of IMRUService)().MRUList.First())
+            Assert.Empty(Captions)
         End Sub
 
         <Fact>
         Public Sub LegacyProjectImportsEachCaseFileFoundFromItsFolder()
-            Directory.CreateDirectory(Path.Combine(_Folder, "Cases"))
-            Dim srp = Path.Combine(_Folder, "Legacy.srp")
+            Directory.CreateDirectory(Path.Combine(Folder, "Cases"))
+            Dim srp = Path.Combine(Folder, "Legacy.srp")
             IO.File.WriteAllText(srp,
                 "<SR1Project><Name>Depot</Name><Address>1 Road\nTown</Address><Reference>R-7</Reference><Notes>n</Notes>" &
                 "<Title>Client Ltd</Title><Author>A. Engineer</Author><CaseReferences>" &
                 "<SR1CaseReference><Path>" & Path.Combine("Cases", "one.xml") & "</Path></SR1CaseReference>" &
                 "<SR1CaseReference><Path>two.xml</Path></SR1CaseReference></CaseReferences></SR1Project>")
-            IO.File.WriteAllText(Path.Combine(_Folder, "Cases", "one.xml"),
+            IO.File.WriteAllText(Path.Combine(Folder, "Cases", "one.xml"),
                 "<SR1Case><Name>Existing</Name><ConsiderR1>true</ConsiderR1><Shield>1</Shield>" &
                 "<Environment><FlashDensity>5</FlashDensity><Rho>500</Rho><TableA1b>2</TableA1b><TableA4>1</TableA4></Environment>" &
                 "<Protection><TableB2>3</TableB2></Protection>" &
@@ -116,12 +74,12 @@ Namespace Global.StrikeRisk.Tests
                 "<Lines><SR1Line><Identification>Power</Identification><RemoteStructure>0</RemoteStructure><Lc>800</Lc><Hc>6</Hc><TableB3>2</TableB3></SR1Line></Lines>" &
                 "<Zones><SR1Zone><Identification>Hall</Identification><Location>1</Location><Lt1>0.01</Lt1><PAb>0.01</PAb><PAe>1</PAe><TableC1b>38</TableC1b>" &
                 "<LOSS0><Np>5</Np><Nt>50</Nt><Tp>2000</Tp></LOSS0></SR1Zone></Zones></SR1Case>")
-            IO.File.WriteAllText(Path.Combine(_Folder, "two.xml"),
+            IO.File.WriteAllText(Path.Combine(Folder, "two.xml"),
                 "<SR1Case><Name>Protected</Name><Environment><FlashDensity>12</FlashDensity></Environment>" &
                 "<Structures><SR1Structure><Identification>Store</Identification></SR1Structure></Structures><Lines><SR1Line /></Lines>" &
                 "<Zones><SR1Zone><Identification>Store</Identification><TableC1b>40</TableC1b></SR1Zone></Zones></SR1Case>")
 
-            _Boot.CoreViewModel.TryOpenProject(srp)
+            Boot.CoreViewModel.TryOpenProject(srp)
 
             Dim project As SRProject = CType(ActiveView, IProjectViewModel).SRProject
             Assert.Equal({"Existing", "Protected"}, project.Cases.Select(Function(c) c.CaseName))
@@ -144,34 +102,34 @@ Namespace Global.StrikeRisk.Tests
             Assert.Equal(39, first.Zones(0).L1DueToFireOrPhysicalDamage)
             Assert.Equal(38, project.Cases(1).Zones(0).L1DueToFireOrPhysicalDamage)
             Assert.Equal(5, first.Zones(0).LOSS0.Np)
-            Assert.Equal(srp, _Boot.Container.Resolve(Of IMRUService)().MRUList.First())
+            Assert.Equal(srp, Boot.Container.Resolve(Of IMRUService)().MRUList.First())
         End Sub
 
         <Fact>
         Public Sub SampleBesideTheProgramOpens()
             Dim sample = Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Samples"), "*.SRPX").First()
 
-            _Boot.Container.Resolve(Of IRecentDocumentsViewModel)().SampleProjectCommand.Execute(sample)
+            Boot.Container.Resolve(Of IRecentDocumentsViewModel)().SampleProjectCommand.Execute(sample)
 
             Dim project As SRProject = CType(ActiveView, IProjectViewModel).SRProject
             Assert.Equal(Path.GetFileName(sample), project.Path)
             Assert.NotEmpty(project.Cases)
             Assert.True(project.Cases(0).R1 > 0)
-            Assert.Empty(_MessageBox.Captions)
+            Assert.Empty(Captions)
         End Sub
 
         <Fact>
         Public Sub MissingFileAndFileOfAnotherTypeShowTheirMessageAndOpenNothing()
             Dim home = ActiveView
-            Dim other = Path.Combine(_Folder, "notes.txt")
+            Dim other = Path.Combine(Folder, "notes.txt")
             IO.File.WriteAllText(other, "not a project")
 
-            _Boot.CoreViewModel.TryOpenProject(Path.Combine(_Folder, "missing.srpx"))
-            _Boot.CoreViewModel.TryOpenProject(other)
+            Boot.CoreViewModel.TryOpenProject(Path.Combine(Folder, "missing.srpx"))
+            Boot.CoreViewModel.TryOpenProject(other)
 
-            Assert.Equal({CoreString("CoreViewModel_FileNotFoundCaption"), CoreString("CoreViewModel_ErrorOpeningCaption")}, _MessageBox.Captions)
+            Assert.Equal({CoreString("CoreViewModel_FileNotFoundCaption"), CoreString("CoreViewModel_ErrorOpeningCaption")}, Captions)
             Assert.Same(home, ActiveView)
-            Assert.Empty(_Boot.Container.Resolve(Of IMRUService)().MRUList)
+            Assert.Empty(Boot.Container.Resolve(Of IMRUService)().MRUList)
         End Sub
 
     End Class

@@ -212,9 +212,10 @@ Namespace ViewModels
             End Get
             Set(value As SRProject)
                 _SRProject = value
-                ' Only SRProject itself is announced. Bound detail properties do not get their own
-                ' notification here.
+                ' SRProject is private, so the bound detail properties (the file's size and dates
+                ' change on a save) are announced as well.
                 RaisePropertyChanged(Function() SRProject)
+                RaisePropertyChanged("")
             End Set
         End Property
 

@@ -106,7 +106,7 @@ Public Class LinesViewModel
             RaisePropertyChanged("IsSelected")
             ' The selected line is active only while this view is both active and selected. Both
             ' commands depend on IsSelected, so their CanExecute state is refreshed.
-            If _LineViewModels.Count > 0 Then ActivationHelper.UpdateActivationStatus(_LineViewModels(_SelectedIndex), IsActive And IsSelected)
+            TryUpdateSelectedLineActivationStatus(_SelectedIndex, IsActive And IsSelected)
             _InsertLineCommand.RaiseCanExecuteChanged()
             _RemoveLineCommand.RaiseCanExecuteChanged()
         End Set
@@ -399,7 +399,7 @@ Public Class LinesViewModel
             MyBase.IsActive = value
             ' Mirrors activity to the commands, so global commands that track activity reach this
             ' case's commands only while it is active.
-            If _LineViewModels.Count > 0 Then ActivationHelper.UpdateActivationStatus(_LineViewModels(_SelectedIndex), value And IsSelected)
+            TryUpdateSelectedLineActivationStatus(_SelectedIndex, value And IsSelected)
             _InsertLineCommand.IsActive = value
             _RemoveLineCommand.IsActive = value
         End Set

@@ -414,9 +414,9 @@ Namespace ViewModels
         Public ReadOnly Property PTUEnabled As Boolean Implements IProtectionZoneViewModel.PTUEnabled
             Get
                 Try
-                    ' PTU inputs apply only to zones located outside. A failure to read the
+                    ' PTU inputs apply only to zones located inside. A failure to read the
                     ' location disables them.
-                    Return _SRZone.ZoneLocation = enuZoneLocation.Outside
+                    Return _SRZone.ZoneLocation = enuZoneLocation.Inside
                 Catch ex As Exception
                     Return False
                 End Try

@@ -403,6 +403,7 @@ Namespace ViewModels
         ''' The colour is read from the settings service on every get; the setter ignores the value.
         ''' </summary>
         <CaseDependsUpon("SRCase.ExcessiveRiskColour")>
+        <DependsUpon("SettingsService.ExcessiveRiskColour")>
         Public Property ExcessiveRiskColour() As String Implements ISummaryViewModel.ExcessiveRiskColour
             Get
                 Return _SettingsService.ExcessiveRiskColour
@@ -412,6 +413,7 @@ Namespace ViewModels
         End Property
 
         <CaseDependsUpon("SRCase.TolerableRiskColour")>
+        <DependsUpon("SettingsService.TolerableRiskColour")>
         Public Property TolerableRiskColour() As String Implements ISummaryViewModel.TolerableRiskColour
             Get
                 Return _SettingsService.TolerableRiskColour
@@ -421,6 +423,7 @@ Namespace ViewModels
         End Property
 
         <CaseDependsUpon("SRCase.ZeroRiskColour")>
+        <DependsUpon("SettingsService.ZeroRiskColour")>
         Public Property ZeroRiskColour() As String Implements ISummaryViewModel.ZeroRiskColour
             Get
                 Return _SettingsService.ZeroRiskColour
@@ -570,6 +573,8 @@ Namespace ViewModels
 
                 'Raises the changed event for dependent properties
                 RaiseDependentPropertyChangedEvents("SRCase")
+                ' The figures (R1Total..., not marked DependsUpon) are told here, once they are new.
+                RaisePropertyChanged("")
 
             Catch ex As Exception
             End Try

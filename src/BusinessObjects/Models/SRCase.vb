@@ -586,6 +586,12 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
         End Sub
 
         Private Sub Children_CollectionChanged(sender As Object, e As NotifyCollectionChangedEventArgs)
+            If sender Is _Structures Then
+                PrimaryStructureIndex = FollowIndex(_PrimaryStructureIndex, e, _Structures.Count)
+                For Each l In _Lines
+                    l.ConnectedRemoteStructureIndex = FollowIndex(l.ConnectedRemoteStructureIndex, e, _Structures.Count)
+                Next
+            End If
             For Each s In _Structures
                 s.SRCase = Me
                 s.RaisePropertyChanged("Index")
@@ -603,6 +609,23 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
             If sender Is _Structures Then RaisePropertyChanged("PrimaryStructure")
             ChildChanged()
         End Sub
+
+        ''' <summary>
+        ''' Where the item that stood at index stands after the change e to its collection (count
+        ''' items now), so that the primary structure, the lines' remote ends and the unprotected
+        ''' case stay on their items when one before them is inserted or removed; -1 once it is
+        ''' itself removed.
+        ''' </summary>
+        Friend Shared Function FollowIndex(index As Integer, e As NotifyCollectionChangedEventArgs, count As Integer) As Integer
+            If index < 0 Then Return index
+            If e.OldItems IsNot Nothing AndAlso e.OldStartingIndex >= 0 AndAlso index >= e.OldStartingIndex Then
+                If index < e.OldStartingIndex + e.OldItems.Count Then Return -1
+                index -= e.OldItems.Count
+            End If
+            If e.NewItems IsNot Nothing AndAlso e.NewStartingIndex >= 0 AndAlso index >= e.NewStartingIndex AndAlso
+               index < count - e.NewItems.Count Then index += e.NewItems.Count
+            Return index
+        End Function
 
         Private Sub SetValue(Of T)(ByRef field As T, value As T, propertyName As String)
             If Equals(field, value) Then Return

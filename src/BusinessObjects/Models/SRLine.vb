@@ -268,14 +268,13 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
         End Property
 
         ''' <summary>
-        ''' Probability of failure of internal systems by a flash near the line (PLI), by the type of
-        ''' line (power 0, telecommunication 1) and the withstand voltage UW.
+        ''' Probability of failure of internal systems by a flash near the line (PLI), by the
+        ''' withstand voltage UW alone (first edition, Table B.7: 1.5 kV 1, 2.5 kV 0.6, 4 kV 0.3, 6 kV 0.16).
         ''' </summary>
         <XmlIgnore>
         Public ReadOnly Property PLI As Double
             Get
-                If _IncomingLineType = 1 Then Return {1, 0.5, 0.2, 0.08, 0.04}(WithstandColumn)
-                Return {1, 0.6, 0.3, 0.16, 0.1}(WithstandColumn)
+                Return {1, 1, 0.6, 0.3, 0.16}(WithstandColumn)
             End Get
         End Property
 
@@ -406,7 +405,8 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
 #End Region
 
         ''' <summary>
-        ''' Column of the PLD and PLI tables for UW: 1, 1.5, 2.5, 4 and 6 kV.
+        ''' Column of the PLD and PLI tables for UW: 1, 1.5, 2.5, 4 and 6 kV (the first edition's
+        ''' Tables B.6 and B.7 start at 1.5 kV; the 1 kV PLD values are those of the 2010 edition).
         ''' </summary>
         Private ReadOnly Property WithstandColumn As Integer
             Get

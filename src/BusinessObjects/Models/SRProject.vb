@@ -152,6 +152,7 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
                 Next
             End If
             For Each c In _Cases
+                If e.NewItems Is Nothing OrElse Not e.NewItems.Contains(c) Then c.UnprotectedCaseIndex = SRCase.FollowIndex(c.UnprotectedCaseIndex, e, _Cases.Count)
                 c.SRProject = Me
                 c.RaisePropertyChanged("Index")
             Next

@@ -6,7 +6,8 @@ Namespace Global.StrikeRisk.Infrastructure.BaseClasses
 
     ''' <summary>
     ''' Base of the models and view models: change notification, setting a value with its undo
-    ''' record, and re-raising the properties marked DependsUpon or CaseDependsUpon a changed name.
+    ''' record, and re-raising the properties marked DependsUpon or CaseDependsUpon a changed name
+    ''' (or named as its last part).
     ''' </summary>
     Public MustInherit Class ModelBase
         Implements INotifyPropertyChanged
@@ -84,15 +85,32 @@ Namespace Global.StrikeRisk.Infrastructure.BaseClasses
         End Function
 
         ''' <summary>
+        ''' Every property depends on the model property of its own name: a change forwarded as
+        ''' "Zone.hZ1" (whatever the prefix) raises hZ1, which reads that model property.
+        ''' </summary>
+        Private Class SameNameDependency
+            Inherits DependsUponAttribute
+
+            Public Sub New(ByVal name As String)
+                MyBase.New(name)
+            End Sub
+
+            Public Overrides Function Matches(ByVal changedName As String) As Boolean
+                Return changedName.EndsWith("." & Name, StringComparison.Ordinal)
+            End Function
+        End Class
+
+        ''' <summary>
         ''' Raises PropertyChanged for every property whose DependsUpon or CaseDependsUpon
-        ''' attribute matches changedName.
+        ''' attribute matches changedName, and for the property named as the last part of a
+        ''' qualified changedName.
         ''' </summary>
         Public Sub RaiseDependentPropertyChangedEvents(ByVal changedName As String)
             Dim dependencies As List(Of KeyValuePair(Of DependsUponAttribute, String)) = Nothing
             SyncLock _Dependencies
                 If Not _Dependencies.TryGetValue(Me.GetType(), dependencies) Then
                     dependencies = (From p In Me.GetType().GetProperties()
-                                    From a In p.GetCustomAttributes(GetType(DependsUponAttribute), True).Cast(Of DependsUponAttribute)()
+                                    From a In p.GetCustomAttributes(GetType(DependsUponAttribute), True).Cast(Of DependsUponAttribute)().Concat({New SameNameDependency(p.Name)})
                                     Select New KeyValuePair(Of DependsUponAttribute, String)(a, p.Name)).ToList()
                     _Dependencies(Me.GetType()) = dependencies
                 End If
