@@ -19,21 +19,17 @@ Public Class Bootstrapper
     Private ReadOnly _MessageBoxService As IMessageBoxService
     Private ReadOnly _OpenFileDialogService As IOpenFileDialogService
     Private ReadOnly _SaveFileDialogService As ISaveFileDialogService
-    Private ReadOnly _Configure As Action(Of IUnityContainer)
     Private _CoreViewModel As ICoreViewModel
 
     ''' <summary>
-    ''' A service given here replaces the module's; Configure runs after the module is initialised
-    ''' and before anything is resolved, so it may replace any registration.
+    ''' A service given here replaces the module's.
     ''' </summary>
     Public Sub New(Optional MessageBoxService As IMessageBoxService = Nothing,
                    Optional OpenFileDialogService As IOpenFileDialogService = Nothing,
-                   Optional SaveFileDialogService As ISaveFileDialogService = Nothing,
-                   Optional Configure As Action(Of IUnityContainer) = Nothing)
+                   Optional SaveFileDialogService As ISaveFileDialogService = Nothing)
         _MessageBoxService = MessageBoxService
         _OpenFileDialogService = OpenFileDialogService
         _SaveFileDialogService = SaveFileDialogService
-        _Configure = Configure
     End Sub
 
     Public Sub Run()
@@ -46,7 +42,6 @@ Public Class Bootstrapper
         If _MessageBoxService IsNot Nothing Then _Container.RegisterInstance(Of IMessageBoxService)(_MessageBoxService)
         If _OpenFileDialogService IsNot Nothing Then _Container.RegisterInstance(Of IOpenFileDialogService)(_OpenFileDialogService)
         If _SaveFileDialogService IsNot Nothing Then _Container.RegisterInstance(Of ISaveFileDialogService)(_SaveFileDialogService)
-        If _Configure IsNot Nothing Then _Configure(_Container)
 
         _CoreViewModel = _Container.Resolve(Of ICoreViewModel)()
 

@@ -33,8 +33,7 @@ Public Class CoreModule
         ' The models reach the calculators through this shared property.
         SRProject.RiskCalculatorService = _Container.Resolve(Of IRiskCalculatorService)()
 
-        RegisterNavigationTargets()
-        RegisterRegionViews()
+        RegisterRegions()
     End Sub
 
     Private Sub RegisterServices()
@@ -86,9 +85,6 @@ Public Class CoreModule
 
         _Container.RegisterType(Of IHomeViewModel, HomeViewModel)()
         _Container.RegisterType(Of ITemplatesViewModel, TemplatesViewModel)()
-        _Container.RegisterType(Of ITemplateViewModel, TemplateViewModel)()
-        _Container.RegisterType(Of INewViewModel, NewViewModel)()
-        _Container.RegisterType(Of IOpenViewModel, OpenViewModel)()
         _Container.RegisterType(Of IRecentDocumentsViewModel, RecentDocumentsViewModel)()
         _Container.RegisterType(Of IMRUViewModel, MRUViewModel)()
         _Container.RegisterType(Of ISampleViewModel, SampleViewModel)()
@@ -114,17 +110,14 @@ Public Class CoreModule
         _Container.RegisterType(Of IProtectionZoneViewModel, ProtectionZoneViewModel)()
     End Sub
 
-    Private Sub RegisterNavigationTargets()
+    ''' <summary>
+    ''' The navigation targets, and the views that the region hosts create when they fill their
+    ''' region (a region's context is set first).
+    ''' </summary>
+    Private Sub RegisterRegions()
         Dim regionManager = _Container.Resolve(Of IRegionManager)()
         regionManager.RegisterNavigationTarget("HomeView", Function() _Container.Resolve(Of IHomeViewModel)())
         regionManager.RegisterNavigationTarget("ProjectView", Function() _Container.Resolve(Of IProjectViewModel)())
-    End Sub
-
-    ''' <summary>
-    ''' The region hosts create these when they fill their region; a region's context is set first.
-    ''' </summary>
-    Private Sub RegisterRegionViews()
-        Dim regionManager = _Container.Resolve(Of IRegionManager)()
         regionManager.RegisterViewWithRegion("SummaryRegion", Function() _Container.Resolve(Of ISummaryViewModel)())
         regionManager.RegisterViewWithRegion("DetailsRegion", Function() _Container.Resolve(Of IDetailsViewModel)())
         regionManager.RegisterViewWithRegion("RecentDocumentsRegion", Function() _Container.Resolve(Of IRecentDocumentsViewModel)())

@@ -16,11 +16,10 @@ Namespace Global.StrikeRisk.BusinessObjects
     End Enum
 
     ''' <summary>
-    ''' The same locations under the names the protection screen uses.
+    ''' The inside location under the name the protection screen uses.
     ''' </summary>
     Public Enum enuZoneLocation
         Inside = ZoneLocations.InsideStructure
-        Outside = ZoneLocations.OutsideStructure
     End Enum
 
     ''' <summary>

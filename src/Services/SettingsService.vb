@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Reflection
+Imports System.Runtime.CompilerServices
 Imports System.Xml.Linq
 Imports StrikeRisk.Modules.Core.Interfaces
 
@@ -26,13 +27,16 @@ Namespace Services
             End If
         End Sub
 
-        Private Function GetSetting(ByVal Name As String, ByVal DefaultValue As String) As String
+        ''' <summary>
+        ''' The setting named after the calling property, or DefaultValue when it has none.
+        ''' </summary>
+        Private Function GetSetting(ByVal DefaultValue As String, <CallerMemberName> Optional ByVal Name As String = Nothing) As String
             Dim value As String = Nothing
             If _Settings.TryGetValue(Name, value) Then Return value
             Return DefaultValue
         End Function
 
-        Private Sub SetSetting(ByVal Name As String, ByVal Value As String)
+        Private Sub SetSetting(ByVal Value As String, <CallerMemberName> Optional ByVal Name As String = Nothing)
             Dim current As String = Nothing
             If _Settings.TryGetValue(Name, current) AndAlso current = Value Then Return
             _Settings(Name) = Value
@@ -55,58 +59,58 @@ Namespace Services
 
         Public ReadOnly Property UserName As String Implements ISettingsService.UserName
             Get
-                Return GetSetting("UserName", Environment.UserName)
+                Return GetSetting(Environment.UserName)
             End Get
         End Property
 
         Public ReadOnly Property CompanyName As String Implements ISettingsService.CompanyName
             Get
-                Return GetSetting("CompanyName", String.Empty)
+                Return GetSetting(String.Empty)
             End Get
         End Property
 
         Public Property ExcessiveRiskColour As String Implements ISettingsService.ExcessiveRiskColour
             Get
-                Return GetSetting("ExcessiveRiskColour", "#FFFF9999")
+                Return GetSetting("#FFFF9999")
             End Get
             Set(ByVal value As String)
-                SetSetting("ExcessiveRiskColour", value)
+                SetSetting(value)
             End Set
         End Property
 
         Public Property TolerableRiskColour As String Implements ISettingsService.TolerableRiskColour
             Get
-                Return GetSetting("TolerableRiskColour", "#FF99E699")
+                Return GetSetting("#FF99E699")
             End Get
             Set(ByVal value As String)
-                SetSetting("TolerableRiskColour", value)
+                SetSetting(value)
             End Set
         End Property
 
         Public Property ZeroRiskColour As String Implements ISettingsService.ZeroRiskColour
             Get
-                Return GetSetting("ZeroRiskColour", "#FFE0E0E0")
+                Return GetSetting("#FFE0E0E0")
             End Get
             Set(ByVal value As String)
-                SetSetting("ZeroRiskColour", value)
+                SetSetting(value)
             End Set
         End Property
 
         Public Property CompanyLogo As String Implements ISettingsService.CompanyLogo
             Get
-                Return GetSetting("CompanyLogo", String.Empty)
+                Return GetSetting(String.Empty)
             End Get
             Set(ByVal value As String)
-                SetSetting("CompanyLogo", value)
+                SetSetting(value)
             End Set
         End Property
 
         Public Property LargeCompanyLogo As String Implements ISettingsService.LargeCompanyLogo
             Get
-                Return GetSetting("LargeCompanyLogo", String.Empty)
+                Return GetSetting(String.Empty)
             End Get
             Set(ByVal value As String)
-                SetSetting("LargeCompanyLogo", value)
+                SetSetting(value)
             End Set
         End Property
 
@@ -115,19 +119,19 @@ Namespace Services
         ''' </summary>
         Public Property HomeRecentDocumentsRegionWidth As String Implements ISettingsService.HomeRecentDocumentsRegionWidth
             Get
-                Return GetSetting("HomeRecentDocumentsRegionWidth", "350")
+                Return GetSetting("350")
             End Get
             Set(ByVal value As String)
-                SetSetting("HomeRecentDocumentsRegionWidth", value)
+                SetSetting(value)
             End Set
         End Property
 
         Public Property CasesRegionWidth As String Implements ISettingsService.CasesRegionWidth
             Get
-                Return GetSetting("CasesRegionWidth", "220")
+                Return GetSetting("220")
             End Get
             Set(ByVal value As String)
-                SetSetting("CasesRegionWidth", value)
+                SetSetting(value)
             End Set
         End Property
 

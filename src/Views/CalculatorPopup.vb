@@ -46,7 +46,6 @@ Namespace Global.StrikeRisk.Views
                 .Content = Application.LoadComponent(New Uri("/StrikeRiskModulesCore;component/Views/CalculatorView.xaml", UriKind.Relative))}
             Dim owner As Window = Application.Current?.MainWindow
             If owner IsNot Nothing AndAlso owner IsNot popup AndAlso owner.IsLoaded Then popup.Owner = owner
-            calculator.HostNotification = calculator
             calculator.HostWindow = popup
             AddHandler popup.Closed, Sub() e.Callback.Invoke()
             popup.ShowDialog()

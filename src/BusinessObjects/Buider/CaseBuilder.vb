@@ -6,9 +6,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Buider
     ''' Builds a case: its name and its structures (the first is the primary one), lines and zones.
     ''' </summary>
     Public Interface ICaseBuilder
-        ''' <summary>
-        ''' Starts a new SRCase with the defaults for the standard.
-        ''' </summary>
         Sub Reset(Optional Standard As SR_STANDARD = SR_STANDARD.EN_62305_2)
         Function withCaseName(CaseName As String) As ICaseBuilder
         Function withStructure(SRStructure As SRStructure) As ICaseBuilder

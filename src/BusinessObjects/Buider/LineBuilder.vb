@@ -6,9 +6,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Buider
     ''' Builds a line with its sections; a line built without one gets a default section.
     ''' </summary>
     Public Interface ILineBuilder
-        ''' <summary>
-        ''' Starts a new SRLine with the defaults for the standard.
-        ''' </summary>
         Sub Reset(Optional Standard As SR_STANDARD = SR_STANDARD.EN_62305_2)
         Function withIdentification(Identification As String) As ILineBuilder
         Function withSection(Section As SRLineSection) As ILineBuilder
@@ -26,7 +23,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Buider
 
         Public Sub Reset(Optional Standard As SR_STANDARD = SR_STANDARD.EN_62305_2) Implements ILineBuilder.Reset
             _SRLine = New SRLine()
-            _SRLine.Cdc = 1
             _SRLine.PSPDe = 1
             _SRLine.PSPDc = 1
         End Sub

@@ -6,9 +6,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Buider
     ''' Builds a line section: aerial, 1000 m long and 6 m high unless changed.
     ''' </summary>
     Public Interface ILineSectionBuilder
-        ''' <summary>
-        ''' Starts a new SRLineSection with the defaults for the standard.
-        ''' </summary>
         Sub Reset(Optional Standard As SR_STANDARD = SR_STANDARD.EN_62305_2)
         Function withIdentification(Identification As String) As ILineSectionBuilder
         Function build() As SRLineSection

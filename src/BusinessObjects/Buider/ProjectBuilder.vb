@@ -2,13 +2,7 @@ Imports StrikeRisk.BusinessObjects.Models
 Imports StrikeRisk.Resources.Enums
 
 Namespace Global.StrikeRisk.BusinessObjects.Buider
-    ''' <summary>
-    ''' Builds a project: its standard and its cases.
-    ''' </summary>
     Public Interface IProjectBuilder
-        ''' <summary>
-        ''' Starts a new SRProject with the defaults for the standard.
-        ''' </summary>
         Sub Reset(Optional Standard As SR_STANDARD = SR_STANDARD.EN_62305_2)
         Function [With]([Case] As SRCase) As IProjectBuilder
         Function build() As SRProject

@@ -2,13 +2,7 @@ Imports StrikeRisk.BusinessObjects.Models
 Imports StrikeRisk.Resources.Enums
 
 Namespace Global.StrikeRisk.BusinessObjects.Buider
-    ''' <summary>
-    ''' Builds a structure.
-    ''' </summary>
     Public Interface IStructureBuilder
-        ''' <summary>
-        ''' Starts a new SRStructure with the defaults for the standard.
-        ''' </summary>
         Sub Reset(Optional Standard As SR_STANDARD = SR_STANDARD.EN_62305_2)
         Function withIdentification(Identification As String) As IStructureBuilder
         Function build() As SRStructure
@@ -25,7 +19,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Buider
 
         Public Sub Reset(Optional Standard As SR_STANDARD = SR_STANDARD.EN_62305_2) Implements IStructureBuilder.Reset
             _SRStructure = New SRStructure()
-
         End Sub
 
         Public Function withIdentification(Identification As String) As IStructureBuilder Implements IStructureBuilder.withIdentification

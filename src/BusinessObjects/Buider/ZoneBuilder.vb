@@ -6,9 +6,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Buider
     ''' Builds a zone inside the structure, occupied all year.
     ''' </summary>
     Public Interface IZoneBuilder
-        ''' <summary>
-        ''' Starts a new SRZone with the defaults for the standard.
-        ''' </summary>
         Sub Reset(Optional Standard As SR_STANDARD = SR_STANDARD.EN_62305_2)
         Function withIdentification(Identification As String) As IZoneBuilder
         Function build() As SRZone

@@ -1,6 +1,5 @@
 Imports System.Collections.ObjectModel
 Imports System.Collections.Specialized
-Imports System.ComponentModel
 Imports System.Xml.Serialization
 Imports StrikeRisk.Infrastructure.BaseClasses
 Imports StrikeRisk.Modules.Core.Services
@@ -258,7 +257,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
             Set(value As SRFinancial)
                 _Financial = value
                 If value IsNot Nothing Then value.SRCase = Me
-                RaisePropertyChanged("Financial")
             End Set
         End Property
 
@@ -270,7 +268,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
             Set(value As SRProject)
                 If _SRProject Is value Then Return
                 _SRProject = value
-                RaisePropertyChanged("SRProject")
                 RaisePropertyChanged("Standard")
             End Set
         End Property
@@ -278,7 +275,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
         ''' <summary>
         ''' Position in the project's cases, -1 outside a project.
         ''' </summary>
-        <XmlIgnore>
         Public ReadOnly Property Index As Integer
             Get
                 If _SRProject Is Nothing Then Return -1
@@ -286,7 +282,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property Standard As Integer
             Get
                 If _SRProject Is Nothing Then Return _Standard
@@ -294,7 +289,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property PrimaryStructure As SRStructure
             Get
                 If _PrimaryStructureIndex < 0 OrElse _PrimaryStructureIndex >= _Structures.Count Then Return Nothing
@@ -305,7 +299,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
         ''' <summary>
         ''' The case of the same project this one is compared with (financial tab), Nothing for -1.
         ''' </summary>
-        <XmlIgnore>
         Public ReadOnly Property UnprotectedCase As SRCase
             Get
                 If _SRProject Is Nothing OrElse _UnprotectedCaseIndex < 0 OrElse _UnprotectedCaseIndex >= _SRProject.Cases.Count Then Return Nothing
@@ -315,188 +308,165 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
 
 #Region "Calculated"
 
-        Private ReadOnly Property Calculator As IRiskCalculator
+        ''' <summary>
+        ''' The calculator of the case's standard, also for its zones, lines and protections.
+        ''' </summary>
+        Friend ReadOnly Property Calculator As IRiskCalculator
             Get
                 Return SRProject.RiskCalculatorService.GetCalculator(Standard)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R1 As Double
             Get
                 Return Calculator.R1(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R1Direct As Double
             Get
                 Return Calculator.R1Direct(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R1Indirect As Double
             Get
                 Return Calculator.R1Indirect(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R1RA As Double
             Get
                 Return Calculator.R1RA(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R1RB As Double
             Get
                 Return Calculator.R1RB(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R1RC As Double
             Get
                 Return Calculator.R1RC(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R1RM As Double
             Get
                 Return Calculator.R1RM(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R2 As Double
             Get
                 Return Calculator.R2(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R2Direct As Double
             Get
                 Return Calculator.R2Direct(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R2Indirect As Double
             Get
                 Return Calculator.R2Indirect(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R2RB As Double
             Get
                 Return Calculator.R2RB(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R2RC As Double
             Get
                 Return Calculator.R2RC(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R2RM As Double
             Get
                 Return Calculator.R2RM(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R3 As Double
             Get
                 Return Calculator.R3(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R3Direct As Double
             Get
                 Return Calculator.R3Direct(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R3Indirect As Double
             Get
                 Return Calculator.R3Indirect(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R3RB As Double
             Get
                 Return Calculator.R3RB(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R4 As Double
             Get
                 Return Calculator.R4(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R4Direct As Double
             Get
                 Return Calculator.R4Direct(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R4Indirect As Double
             Get
                 Return Calculator.R4Indirect(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R4RA As Double
             Get
                 Return Calculator.R4RA(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R4RB As Double
             Get
                 Return Calculator.R4RB(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R4RC As Double
             Get
                 Return Calculator.R4RC(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R4RM As Double
             Get
                 Return Calculator.R4RM(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property Ng As Double
             Get
                 Return Calculator.Ng(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property Nt As Integer
             Get
                 Return Calculator.Nt(Me)
@@ -506,28 +476,24 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
         ''' <summary>
         ''' Tolerable risks of the first edition: 1E-5 for loss of human life, 1E-3 otherwise.
         ''' </summary>
-        <XmlIgnore>
         Public ReadOnly Property R1Tolerable As Double
             Get
                 Return 0.00001
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R2Tolerable As Double
             Get
                 Return 0.001
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R3Tolerable As Double
             Get
                 Return 0.001
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R4Tolerable As Double
             Get
                 Return 0.001
@@ -537,14 +503,12 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
         ''' <summary>
         ''' Users served by the structure: the sum over its zones.
         ''' </summary>
-        <XmlIgnore>
         Public ReadOnly Property nz2 As Double
             Get
                 Return Aggregate z In _Zones Into Sum(CDbl(z.NumberOfUsersServedByZone))
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property HeritageCost As Double
             Get
                 Return Aggregate z In _Zones Into Sum(z.HeritageCost)
@@ -554,7 +518,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
         ''' <summary>
         ''' Total value of the structure: animals, building, content and systems of every zone.
         ''' </summary>
-        <XmlIgnore>
         Public ReadOnly Property costCt As Double
             Get
                 Return Aggregate z In _Zones Into Sum(z.costCa + z.costCb + z.costCc + z.costCs)
@@ -594,19 +557,13 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
             End If
             For Each s In _Structures
                 s.SRCase = Me
-                s.RaisePropertyChanged("Index")
-                s.RaisePropertyChanged("StructureNo")
-                s.RaisePropertyChanged("IsPrimary")
             Next
             For Each l In _Lines
                 l.SRCase = Me
-                l.RaisePropertyChanged("LineNo")
             Next
             For Each z In _Zones
                 z.SRCase = Me
-                z.RaisePropertyChanged("ZoneNo")
             Next
-            If sender Is _Structures Then RaisePropertyChanged("PrimaryStructure")
             ChildChanged()
         End Sub
 
@@ -631,12 +588,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
             If Equals(field, value) Then Return
             field = value
             RaisePropertyChanged(propertyName)
-            If propertyName = "PrimaryStructureIndex" Then
-                RaisePropertyChanged("PrimaryStructure")
-                For Each s In _Structures
-                    s.RaisePropertyChanged("IsPrimary")
-                Next
-            End If
             ChildChanged()
         End Sub
 

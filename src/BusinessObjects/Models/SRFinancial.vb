@@ -1,6 +1,5 @@
 Imports System.Xml.Serialization
 Imports StrikeRisk.Infrastructure.BaseClasses
-Imports StrikeRisk.Modules.Core.Services
 
 Namespace Global.StrikeRisk.BusinessObjects.Models
     ''' <summary>
@@ -59,7 +58,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
         ''' <summary>
         ''' CP: the LPS, the zones' fire, shield and shock protection and the lines' SPDs.
         ''' </summary>
-        <XmlIgnore>
         Public ReadOnly Property CostOfProtection As Double
             Get
                 If SRCase Is Nothing Then Return 0
@@ -69,7 +67,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property AnnualCostOfProtection As Double
             Get
                 Return CostOfProtection * (_InterestRate + _AmortizationRate + _MaintenanceRate)
@@ -80,7 +77,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
         ''' CRL, summed over the zones from the economic (R4) components: (RA + RU) * ca + (RB + RV) *
         ''' (ca + cb + cc + cs) + (RC + RM + RW + RZ) * cs, with the zone's own values.
         ''' </summary>
-        <XmlIgnore>
         Public ReadOnly Property CostOfResidualLoss As Double
             Get
                 If SRCase Is Nothing OrElse SRCase.SRProject Is Nothing Then Return 0
@@ -99,16 +95,12 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property AnnualSaving As Double
             Get
                 Return _CostOfLoss - (AnnualCostOfProtection + CostOfResidualLoss)
             End Get
         End Property
 
-        ''' <summary>
-        ''' Tells listeners that the calculated figures may have changed.
-        ''' </summary>
         Friend Sub RaiseCalculatedChanged()
             RaisePropertyChanged("CostOfProtection")
             RaisePropertyChanged("AnnualCostOfProtection")

@@ -2,7 +2,6 @@ Imports System.Collections.ObjectModel
 Imports System.Collections.Specialized
 Imports System.Xml.Serialization
 Imports StrikeRisk.Infrastructure.BaseClasses
-Imports StrikeRisk.Modules.Core.Services
 
 Namespace Global.StrikeRisk.BusinessObjects.Models
     ''' <summary>
@@ -14,7 +13,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
         Inherits ModelBase
 
         Private ReadOnly _LineSections As New ObservableCollection(Of SRLineSection)
-        Private _SRCase As SRCase
 
         Public Sub New()
             AddHandler _LineSections.CollectionChanged, AddressOf LineSections_CollectionChanged
@@ -199,15 +197,7 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
 
         <XmlIgnore>
         Public Property SRCase As SRCase
-            Get
-                Return _SRCase
-            End Get
-            Set(value As SRCase)
-                _SRCase = value
-            End Set
-        End Property
 
-        <XmlIgnore>
         Public ReadOnly Property LineNo As Integer
             Get
                 If _SRCase Is Nothing Then Return 0
@@ -218,7 +208,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
         ''' <summary>
         ''' The structure at the far end (ConnectedRemoteStructureIndex in the case), Nothing for -1.
         ''' </summary>
-        <XmlIgnore>
         Public ReadOnly Property ConnectedRemoteStructure As SRStructure
             Get
                 If _SRCase Is Nothing OrElse _ConnectedRemoteStructureIndex < 0 OrElse _ConnectedRemoteStructureIndex >= _SRCase.Structures.Count Then Return Nothing
@@ -229,7 +218,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
         ''' <summary>
         ''' Height of the structure at the far end (a) of the line, 0 when there is none.
         ''' </summary>
-        <XmlIgnore>
         Public ReadOnly Property Ha As Double
             Get
                 Return HeightOf(ConnectedRemoteStructure)
@@ -239,7 +227,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
         ''' <summary>
         ''' Height of the structure the line enters (b): the case's primary structure.
         ''' </summary>
-        <XmlIgnore>
         Public ReadOnly Property Hb As Double
             Get
                 If _SRCase Is Nothing Then Return 0
@@ -251,7 +238,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
         ''' Probability of failure of internal systems by a flash to the line (PLD), by the screen
         ''' resistance of the line (IncomingLineShielding row) and the withstand voltage UW.
         ''' </summary>
-        <XmlIgnore>
         Public ReadOnly Property PLD As Double
             Get
                 Select Case _IncomingLineShielding
@@ -271,7 +257,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
         ''' Probability of failure of internal systems by a flash near the line (PLI), by the
         ''' withstand voltage UW alone (first edition, Table B.7: 1.5 kV 1, 2.5 kV 0.6, 4 kV 0.3, 6 kV 0.16).
         ''' </summary>
-        <XmlIgnore>
         Public ReadOnly Property PLI As Double
             Get
                 Return {1, 1, 0.6, 0.3, 0.16}(WithstandColumn)
@@ -285,14 +270,12 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
         ''' aerial bonded, 7 lightning protective cable or duct, 8 no external line, 9 isolating
         ''' interfaces).
         ''' </summary>
-        <XmlIgnore>
         Public ReadOnly Property Cld As Double
             Get
                 Return If(_ShieldingGroundingAndIsolation >= 7, 0, 1)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property Cli As Double
             Get
                 Select Case _ShieldingGroundingAndIsolation
@@ -312,93 +295,75 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
 
 #Region "Calculated"
 
-        Private ReadOnly Property Calculator As IRiskCalculator
-            Get
-                Return SRProject.RiskCalculatorService.GetCalculator(_SRCase.Standard)
-            End Get
-        End Property
-
-        <XmlIgnore>
         Public ReadOnly Property R1RU As Double
             Get
-                Return Calculator.R1RU(Me)
+                Return _SRCase.Calculator.R1RU(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R1RV As Double
             Get
-                Return Calculator.R1RV(Me)
+                Return _SRCase.Calculator.R1RV(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R1RW As Double
             Get
-                Return Calculator.R1RW(Me)
+                Return _SRCase.Calculator.R1RW(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R1RZ As Double
             Get
-                Return Calculator.R1RZ(Me)
+                Return _SRCase.Calculator.R1RZ(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R2RV As Double
             Get
-                Return Calculator.R2RV(Me)
+                Return _SRCase.Calculator.R2RV(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R2RW As Double
             Get
-                Return Calculator.R2RW(Me)
+                Return _SRCase.Calculator.R2RW(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R2RZ As Double
             Get
-                Return Calculator.R2RZ(Me)
+                Return _SRCase.Calculator.R2RZ(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R3RV As Double
             Get
-                Return Calculator.R3RV(Me)
+                Return _SRCase.Calculator.R3RV(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R4RU As Double
             Get
-                Return Calculator.R4RU(Me)
+                Return _SRCase.Calculator.R4RU(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R4RV As Double
             Get
-                Return Calculator.R4RV(Me)
+                Return _SRCase.Calculator.R4RV(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R4RW As Double
             Get
-                Return Calculator.R4RW(Me)
+                Return _SRCase.Calculator.R4RW(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property R4RZ As Double
             Get
-                Return Calculator.R4RZ(Me)
+                Return _SRCase.Calculator.R4RZ(Me)
             End Get
         End Property
 
@@ -438,7 +403,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
         Private Sub LineSections_CollectionChanged(sender As Object, e As NotifyCollectionChangedEventArgs)
             For Each ls In _LineSections
                 ls.SRLine = Me
-                ls.RaisePropertyChanged("SectionNo")
             Next
             If _SRCase IsNot Nothing Then _SRCase.ChildChanged()
         End Sub
@@ -447,7 +411,7 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
             If Equals(field, value) Then Return
             field = value
             RaisePropertyChanged(propertyName)
-            For Each calculated In {"ConnectedRemoteStructure", "Ha", "PLD", "PLI", "Cld", "Cli"}
+            For Each calculated In {"ConnectedRemoteStructure", "PLD", "PLI", "Cld", "Cli"}
                 RaisePropertyChanged(calculated)
             Next
             If _SRCase IsNot Nothing Then _SRCase.ChildChanged()

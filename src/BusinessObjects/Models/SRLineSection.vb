@@ -82,7 +82,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
         <XmlIgnore>
         Public Property SRLine As SRLine
 
-        <XmlIgnore>
         Public ReadOnly Property SRCase As SRCase
             Get
                 If SRLine Is Nothing Then Return Nothing
@@ -90,7 +89,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property SectionNo As Integer
             Get
                 If SRLine Is Nothing Then Return 0

@@ -1,6 +1,5 @@
 Imports System.Collections.ObjectModel
 Imports System.Collections.Specialized
-Imports System.Xml.Serialization
 Imports StrikeRisk.Infrastructure.BaseClasses
 
 Namespace Global.StrikeRisk.BusinessObjects.Models
@@ -121,7 +120,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property Size As String
             Get
                 If Not IO.File.Exists(_Path) Then Return ""
@@ -129,7 +127,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property Created As Nullable(Of Date)
             Get
                 If Not IO.File.Exists(_Path) Then Return Nothing
@@ -137,7 +134,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property Modified As Nullable(Of Date)
             Get
                 If Not IO.File.Exists(_Path) Then Return Nothing
@@ -154,7 +150,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
             For Each c In _Cases
                 If e.NewItems Is Nothing OrElse Not e.NewItems.Contains(c) Then c.UnprotectedCaseIndex = SRCase.FollowIndex(c.UnprotectedCaseIndex, e, _Cases.Count)
                 c.SRProject = Me
-                c.RaisePropertyChanged("Index")
             Next
         End Sub
 

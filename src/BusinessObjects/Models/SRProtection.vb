@@ -1,6 +1,5 @@
 Imports System.Xml.Serialization
 Imports StrikeRisk.Infrastructure.BaseClasses
-Imports StrikeRisk.Modules.Core.Services
 
 Namespace Global.StrikeRisk.BusinessObjects.Models
     ''' <summary>
@@ -85,42 +84,36 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
         <XmlIgnore>
         Public Property SRZone As SRZone
 
-        <XmlIgnore>
         Public ReadOnly Property None As Boolean
             Get
                 Return Not (_InsulationOfExposedConductor Or _EffectiveSoilEquipotentialization Or _WarningNotices Or _PhysicalRestrictions)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property NonePTU As Boolean
             Get
                 Return Not (_InsulationOfExposedConductorPTU Or _WarningNoticesPTU Or _PhysicalRestrictionsPTU)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property PTU As Double
             Get
                 Return PTUb * PTUc * PTUd
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property PTUb As Double
             Get
                 Return If(_InsulationOfExposedConductorPTU, 0.01, 1)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property PTUc As Double
             Get
                 Return If(_WarningNoticesPTU, 0.1, 1)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property PTUd As Double
             Get
                 Return If(_PhysicalRestrictionsPTU, 0, 1)
@@ -129,44 +122,33 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
 
 #Region "Calculated"
 
-        Private ReadOnly Property Calculator As IRiskCalculator
-            Get
-                Return SRProject.RiskCalculatorService.GetCalculator(SRZone.SRCase.Standard)
-            End Get
-        End Property
-
-        <XmlIgnore>
         Public ReadOnly Property PA As Double
             Get
-                Return Calculator.PA(Me)
+                Return SRZone.SRCase.Calculator.PA(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property PAb As Double
             Get
-                Return Calculator.PAb(Me)
+                Return SRZone.SRCase.Calculator.PAb(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property PAc As Double
             Get
-                Return Calculator.PAc(Me)
+                Return SRZone.SRCase.Calculator.PAc(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property PAd As Double
             Get
-                Return Calculator.PAd(Me)
+                Return SRZone.SRCase.Calculator.PAd(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property PAe As Double
             Get
-                Return Calculator.PAe(Me)
+                Return SRZone.SRCase.Calculator.PAe(Me)
             End Get
         End Property
 

@@ -93,7 +93,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
         <XmlIgnore>
         Public Property SRCase As SRCase
 
-        <XmlIgnore>
         Public ReadOnly Property Index As Integer
             Get
                 If SRCase Is Nothing Then Return -1
@@ -101,14 +100,12 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property StructureNo As Integer
             Get
                 Return Index + 1
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property IsPrimary As Boolean
             Get
                 Return SRCase IsNot Nothing AndAlso Index >= 0 AndAlso Index = SRCase.PrimaryStructureIndex

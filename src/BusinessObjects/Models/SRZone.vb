@@ -1,6 +1,5 @@
 Imports System.Xml.Serialization
 Imports StrikeRisk.Infrastructure.BaseClasses
-Imports StrikeRisk.Modules.Core.Services
 
 Namespace Global.StrikeRisk.BusinessObjects.Models
     ''' <summary>
@@ -19,7 +18,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
         Private _LOSS4 As New SRLoss()
         Private _LOSS5 As New SRLoss()
         Private _LOSS6 As New SRLoss()
-        Private _SRCase As SRCase
 
         Public Sub New()
             Protection = New SRProtection()
@@ -566,21 +564,12 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
             Set(value As SRProtection)
                 _Protection = value
                 If value IsNot Nothing Then value.SRZone = Me
-                RaisePropertyChanged("Protection")
             End Set
         End Property
 
         <XmlIgnore>
         Public Property SRCase As SRCase
-            Get
-                Return _SRCase
-            End Get
-            Set(value As SRCase)
-                _SRCase = value
-            End Set
-        End Property
 
-        <XmlIgnore>
         Public ReadOnly Property ZoneNo As Integer
             Get
                 If _SRCase Is Nothing Then Return 0
@@ -592,7 +581,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
         ''' The soil or floor reduction factor the calculator reads for step and touch voltages: the
         ''' same factor as ru.
         ''' </summary>
-        <XmlIgnore>
         Public ReadOnly Property rt As Double
             Get
                 Return _ru
@@ -601,177 +589,147 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
 
 #Region "Calculated"
 
-        Private ReadOnly Property Calculator As IRiskCalculator
-            Get
-                Return SRProject.RiskCalculatorService.GetCalculator(_SRCase.Standard)
-            End Get
-        End Property
-
-        <XmlIgnore>
         Public ReadOnly Property RAR1 As Double
             Get
-                Return Calculator.RAR1(Me)
+                Return _SRCase.Calculator.RAR1(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property RBR1 As Double
             Get
-                Return Calculator.RBR1(Me)
+                Return _SRCase.Calculator.RBR1(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property RCR1 As Double
             Get
-                Return Calculator.RCR1(Me)
+                Return _SRCase.Calculator.RCR1(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property RMR1 As Double
             Get
-                Return Calculator.RMR1(Me)
+                Return _SRCase.Calculator.RMR1(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property RBR2 As Double
             Get
-                Return Calculator.RBR2(Me)
+                Return _SRCase.Calculator.RBR2(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property RCR2 As Double
             Get
-                Return Calculator.RCR2(Me)
+                Return _SRCase.Calculator.RCR2(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property RMR2 As Double
             Get
-                Return Calculator.RMR2(Me)
+                Return _SRCase.Calculator.RMR2(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property RBR3 As Double
             Get
-                Return Calculator.RBR3(Me)
+                Return _SRCase.Calculator.RBR3(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property RAR4 As Double
             Get
-                Return Calculator.RAR4(Me)
+                Return _SRCase.Calculator.RAR4(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property RBR4 As Double
             Get
-                Return Calculator.RBR4(Me)
+                Return _SRCase.Calculator.RBR4(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property RCR4 As Double
             Get
-                Return Calculator.RCR4(Me)
+                Return _SRCase.Calculator.RCR4(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property RMR4 As Double
             Get
-                Return Calculator.RMR4(Me)
+                Return _SRCase.Calculator.RMR4(Me)
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property RUR1(LineIndex As Integer) As Double
             Get
-                Return Calculator.RUR1(Me, _SRCase.Lines(LineIndex))
+                Return _SRCase.Calculator.RUR1(Me, _SRCase.Lines(LineIndex))
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property RVR1(LineIndex As Integer) As Double
             Get
-                Return Calculator.RVR1(Me, _SRCase.Lines(LineIndex))
+                Return _SRCase.Calculator.RVR1(Me, _SRCase.Lines(LineIndex))
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property RWR1(LineIndex As Integer) As Double
             Get
-                Return Calculator.RWR1(Me, _SRCase.Lines(LineIndex))
+                Return _SRCase.Calculator.RWR1(Me, _SRCase.Lines(LineIndex))
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property RZR1(LineIndex As Integer) As Double
             Get
-                Return Calculator.RZR1(Me, _SRCase.Lines(LineIndex))
+                Return _SRCase.Calculator.RZR1(Me, _SRCase.Lines(LineIndex))
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property RVR2(LineIndex As Integer) As Double
             Get
-                Return Calculator.RVR2(Me, _SRCase.Lines(LineIndex))
+                Return _SRCase.Calculator.RVR2(Me, _SRCase.Lines(LineIndex))
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property RWR2(LineIndex As Integer) As Double
             Get
-                Return Calculator.RWR2(Me, _SRCase.Lines(LineIndex))
+                Return _SRCase.Calculator.RWR2(Me, _SRCase.Lines(LineIndex))
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property RZR2(LineIndex As Integer) As Double
             Get
-                Return Calculator.RZR2(Me, _SRCase.Lines(LineIndex))
+                Return _SRCase.Calculator.RZR2(Me, _SRCase.Lines(LineIndex))
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property RVR3(LineIndex As Integer) As Double
             Get
-                Return Calculator.RVR3(Me, _SRCase.Lines(LineIndex))
+                Return _SRCase.Calculator.RVR3(Me, _SRCase.Lines(LineIndex))
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property RUR4(LineIndex As Integer) As Double
             Get
-                Return Calculator.RUR4(Me, _SRCase.Lines(LineIndex))
+                Return _SRCase.Calculator.RUR4(Me, _SRCase.Lines(LineIndex))
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property RVR4(LineIndex As Integer) As Double
             Get
-                Return Calculator.RVR4(Me, _SRCase.Lines(LineIndex))
+                Return _SRCase.Calculator.RVR4(Me, _SRCase.Lines(LineIndex))
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property RWR4(LineIndex As Integer) As Double
             Get
-                Return Calculator.RWR4(Me, _SRCase.Lines(LineIndex))
+                Return _SRCase.Calculator.RWR4(Me, _SRCase.Lines(LineIndex))
             End Get
         End Property
 
-        <XmlIgnore>
         Public ReadOnly Property RZR4(LineIndex As Integer) As Double
             Get
-                Return Calculator.RZR4(Me, _SRCase.Lines(LineIndex))
+                Return _SRCase.Calculator.RZR4(Me, _SRCase.Lines(LineIndex))
             End Get
         End Property
 

@@ -37,7 +37,6 @@ Namespace Global.StrikeRisk.BusinessObjects.Serialization
                 _loaded = CType(New XmlSerializer(GetType(T)).Deserialize(_reader), T)
             End Using
             For Each _property As PropertyInfo In GetType(T).GetProperties()
-                If _property.GetIndexParameters().Length > 0 OrElse _property.IsDefined(GetType(XmlIgnoreAttribute), True) Then Continue For
                 Dim _value As Object = _property.GetValue(_loaded)
                 Dim _targetList As IList = TryCast(_property.GetValue(target), IList)
                 If _targetList IsNot Nothing AndAlso _value IsNot Nothing Then

@@ -28,7 +28,6 @@ Namespace Global.StrikeRisk.Infrastructure.BaseClasses
                 If _IsActive <> value Then
                     _IsActive = value
                     RaiseEvent IsActiveChanged(Me, EventArgs.Empty)
-                    RaisePropertyChanged("IsActive")
                 End If
             End Set
         End Property
@@ -69,7 +68,6 @@ Namespace Global.StrikeRisk.Infrastructure.BaseClasses
             For Each memberName In changed
                 RaiseEvent ErrorsChanged(Me, New DataErrorsChangedEventArgs(memberName))
             Next
-            RaisePropertyChanged("HasErrors")
             Return Task.FromResult(HasErrors)
         End Function
 

@@ -18,12 +18,10 @@ Namespace Global.StrikeRisk.Infrastructure.EventMessages
         Public ReadOnly Property SRProject As SRProject
     End Class
 
-    ''' <summary>Carries the project that is closing.</summary>
+    ''' <summary>Tells that the project is closing (no subscriber reads the project).</summary>
     Public Class ProjectCloseEventMessage
         Public Sub New(ByVal SRProject As SRProject)
-            Me.SRProject = SRProject
         End Sub
-        Public ReadOnly Property SRProject As SRProject
     End Class
 
     ''' <summary>Carries the project that was saved.</summary>
@@ -50,36 +48,28 @@ Namespace Global.StrikeRisk.Infrastructure.EventMessages
         Public ReadOnly Property SRCase As SRCase
     End Class
 
-    ''' <summary>Carries the case that was added.</summary>
+    ''' <summary>Tells that a case was added (no subscriber reads the case).</summary>
     Public Class CaseAddedEventMessage
         Public Sub New(ByVal SRCase As SRCase)
-            Me.SRCase = SRCase
         End Sub
-        Public ReadOnly Property SRCase As SRCase
     End Class
 
-    ''' <summary>Carries the case that was removed.</summary>
+    ''' <summary>Tells that a case was removed (no subscriber reads the case).</summary>
     Public Class CaseRemovedEventMessage
         Public Sub New(ByVal SRCase As SRCase)
-            Me.SRCase = SRCase
         End Sub
-        Public ReadOnly Property SRCase As SRCase
     End Class
 
-    ''' <summary>Carries the zone that was added.</summary>
+    ''' <summary>Tells that a zone was added (no subscriber reads the zone).</summary>
     Public Class ZoneAddedEventMessage
         Public Sub New(ByVal SRZone As SRZone)
-            Me.SRZone = SRZone
         End Sub
-        Public ReadOnly Property SRZone As SRZone
     End Class
 
-    ''' <summary>Carries the zone that was removed.</summary>
+    ''' <summary>Tells that a zone was removed (no subscriber reads the zone).</summary>
     Public Class ZoneRemovedEventMessage
         Public Sub New(ByVal SRZone As SRZone)
-            Me.SRZone = SRZone
         End Sub
-        Public ReadOnly Property SRZone As SRZone
     End Class
 
     ''' <summary>Carries the name of an edited property or collection, e.g. "Zones".</summary>

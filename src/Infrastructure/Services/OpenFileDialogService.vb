@@ -7,7 +7,7 @@ Namespace Global.StrikeRisk.Infrastructure.Services
         Implements IOpenFileDialogService
 
         Public Function Show(ByVal Title As String, ByVal Filter As String) As String Implements IOpenFileDialogService.Show
-            Dim dialog As New Microsoft.Win32.OpenFileDialog With {.Title = Title, .Filter = Filter, .CheckFileExists = True}
+            Dim dialog As New Microsoft.Win32.OpenFileDialog With {.Title = Title, .Filter = Filter}
             If dialog.ShowDialog() = True Then Return dialog.FileName
             Return String.Empty
         End Function

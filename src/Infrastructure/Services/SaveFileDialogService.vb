@@ -7,7 +7,7 @@ Namespace Global.StrikeRisk.Infrastructure.Services
         Implements ISaveFileDialogService
 
         Public Function Show(ByVal Title As String, ByVal Filter As String, Optional ByVal FileName As String = "") As String Implements ISaveFileDialogService.Show
-            Dim dialog As New Microsoft.Win32.SaveFileDialog With {.Title = Title, .Filter = Filter, .FileName = FileName, .OverwritePrompt = True}
+            Dim dialog As New Microsoft.Win32.SaveFileDialog With {.Title = Title, .Filter = Filter, .FileName = FileName}
             If dialog.ShowDialog() = True Then Return dialog.FileName
             Return String.Empty
         End Function

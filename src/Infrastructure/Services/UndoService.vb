@@ -11,11 +11,6 @@ Namespace Global.StrikeRisk.Infrastructure.Services
     ''' </summary>
     Public Class ChangeSet
 
-        Public Sub New(ByVal description As String)
-            Me.Description = description
-        End Sub
-
-        Public ReadOnly Property Description As String
         Public ReadOnly Property Changes As New List(Of Change)
 
     End Class
@@ -107,7 +102,7 @@ Namespace Global.StrikeRisk.Infrastructure.Services
 
         Public Sub BeginChangeSetBatch(ByVal description As String, ByVal consolidateChanges As Boolean, Optional ByVal batchMessage As Integer = 0) Implements IUndoService.BeginChangeSetBatch
             If _BatchDepth = 0 Then
-                _CurrentChangeSet = New ChangeSet(description)
+                _CurrentChangeSet = New ChangeSet()
                 _ConsolidateChanges = consolidateChanges
                 _BatchMessage = batchMessage
             End If
@@ -131,11 +126,7 @@ Namespace Global.StrikeRisk.Infrastructure.Services
             If _IsUndoingOrRedoing Then Return
             AddChange(New Change(propertyName, Sub() CallByName(instance, propertyName, CallType.Let, oldValue),
                                  Sub() CallByName(instance, propertyName, CallType.Let, newValue)))
-            Dim notifier = TryCast(instance, INotifyPropertyChanged)
-            If notifier Is Nothing Then
-                Publish(propertyName)
-                Return
-            End If
+            Dim notifier = DirectCast(instance, INotifyPropertyChanged)
             Dim handler As PropertyChangedEventHandler = Nothing
             handler = Sub(sender, e)
                           If Not String.IsNullOrEmpty(e.PropertyName) AndAlso e.PropertyName <> propertyName Then Return
@@ -195,7 +186,7 @@ Namespace Global.StrikeRisk.Infrastructure.Services
             If _BatchDepth > 0 AndAlso _ConsolidateChanges Then
                 _CurrentChangeSet.Changes.Add(change)
             Else
-                Dim changeSet As New ChangeSet(change.PropertyName)
+                Dim changeSet As New ChangeSet()
                 changeSet.Changes.Add(change)
                 Push(changeSet)
             End If

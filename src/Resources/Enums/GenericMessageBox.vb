@@ -5,14 +5,11 @@ Namespace Global.StrikeRisk.Resources.Enums
 
     Public Enum GenericMessageBoxButton
         Ok = 0
-        OkCancel = 1
         YesNoCancel = 3
         YesNo = 4
     End Enum
 
     Public Enum GenericMessageBoxResult
-        None = 0
-        Ok = 1
         Cancel = 2
         Yes = 6
         No = 7
@@ -21,9 +18,6 @@ Namespace Global.StrikeRisk.Resources.Enums
     Public Enum GenericMessageBoxIcon
         None = 0
         [Error] = 16
-        Question = 32
-        Warning = 48
-        Information = 64
     End Enum
 
 End Namespace

@@ -22,8 +22,6 @@ Namespace Prism.Commands
         Public Event CanExecuteChanged As EventHandler Implements ICommand.CanExecuteChanged
 
         Public Sub RegisterCommand(command As ICommand)
-            If command Is Nothing Then Throw New ArgumentNullException(NameOf(command))
-            If command Is Me Then Throw New ArgumentException("A composite command cannot be registered with itself.")
             If _RegisteredCommands.Contains(command) Then Return
             _RegisteredCommands.Add(command)
             AddHandler command.CanExecuteChanged, AddressOf OnRegisteredCommandChanged

@@ -63,20 +63,12 @@ Namespace Prism.Commands
     End Class
 
     ''' <summary>
-    ''' A command whose parameter is cast to T before it reaches the delegates.
+    ''' A command whose parameter is cast to T before it reaches the action; the callers' can-execute
+    ''' checks take no parameter.
     ''' </summary>
     Public Class DelegateCommand(Of T)
         Inherits DelegateCommandBase
 
-        Public Sub New(executeMethod As Action(Of T), Optional canExecuteMethod As Func(Of T, Boolean) = Nothing)
-            MyBase.New(Sub(parameter) executeMethod(CType(parameter, T)),
-                       Function(parameter) canExecuteMethod Is Nothing OrElse canExecuteMethod(CType(parameter, T)))
-        End Sub
-
-        ''' <summary>
-        ''' For a can-execute check that ignores the parameter (Option Strict On refuses to pass
-        ''' such a method where a Func(Of T, Boolean) is expected).
-        ''' </summary>
         Public Sub New(executeMethod As Action(Of T), canExecuteMethod As Func(Of Boolean))
             MyBase.New(Sub(parameter) executeMethod(CType(parameter, T)),
                        Function(parameter) canExecuteMethod())

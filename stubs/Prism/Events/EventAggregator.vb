@@ -1,7 +1,6 @@
 ' Stand-in for the Prism library, Prism.Events (not served by any registry here): own code
 ' written from what the callers in src/ use, not taken from the library.
 Imports System.Reflection
-Imports System.Runtime.CompilerServices
 Imports System.Threading
 
 Namespace Prism.Events
@@ -62,14 +61,11 @@ Namespace Prism.Events
         Private ReadOnly _Subscriptions As New List(Of Subscription)
 
         Public Function Subscribe(action As Action(Of TPayload), threadOption As ThreadOption, keepSubscriberReferenceAlive As Boolean) As SubscriptionToken
-            Dim target As Object = action.Target
             Dim item As New Subscription With {.Token = New SubscriptionToken(), .ThreadOption = threadOption}
-            ' A closure object is held only by the delegate, so it is always kept strongly.
-            If keepSubscriberReferenceAlive OrElse target Is Nothing OrElse
-               target.GetType().IsDefined(GetType(CompilerGeneratedAttribute), False) Then
+            If keepSubscriberReferenceAlive Then
                 item.StrongAction = action
             Else
-                item.WeakTarget = New WeakReference(target)
+                item.WeakTarget = New WeakReference(action.Target)
                 item.Method = action.Method
             End If
             SyncLock _Subscriptions

@@ -37,30 +37,18 @@ Namespace Prism.Regions
 
     ''' <summary>
     ''' The outcome given to the navigation callback: True when the target became active, False when
-    ''' the current view refused to leave or navigation failed (Error then holds the exception).
+    ''' the current view refused to leave or navigation failed.
     ''' </summary>
     Public Class NavigationResult
         Private ReadOnly _Result As Boolean?
-        Private ReadOnly _Error As Exception
 
         Public Sub New(result As Boolean)
             _Result = result
         End Sub
 
-        Public Sub New([error] As Exception)
-            _Result = False
-            _Error = [error]
-        End Sub
-
         Public ReadOnly Property Result As Boolean?
             Get
                 Return _Result
-            End Get
-        End Property
-
-        Public ReadOnly Property [Error] As Exception
-            Get
-                Return _Error
             End Get
         End Property
     End Class

@@ -12,35 +12,18 @@ Namespace Prism.Regions
     Public Class Region
         Implements INotifyPropertyChanged
 
-        Private ReadOnly _Name As String
         Private ReadOnly _RegionManager As RegionManager
         Private ReadOnly _Views As New List(Of Object)
         Private ReadOnly _ViewNames As New Dictionary(Of Object, String)
         Private _ActiveView As Object
-        Private _Context As Object
 
-        Friend Sub New(name As String, regionManager As RegionManager)
-            _Name = name
+        Friend Sub New(regionManager As RegionManager)
             _RegionManager = regionManager
         End Sub
 
         Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
 
-        Public ReadOnly Property Name As String
-            Get
-                Return _Name
-            End Get
-        End Property
-
         Public Property Context As Object
-            Get
-                Return _Context
-            End Get
-            Set(value As Object)
-                _Context = value
-                RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(NameOf(Context)))
-            End Set
-        End Property
 
         Public ReadOnly Property Views As IEnumerable(Of Object)
             Get
@@ -55,31 +38,12 @@ Namespace Prism.Regions
         End Property
 
         ''' <summary>
-        ''' The active view as a collection (empty or one item).
-        ''' </summary>
-        Public ReadOnly Property ActiveViews As IEnumerable(Of Object)
-            Get
-                Return If(_ActiveView Is Nothing, New Object() {}, New Object() {_ActiveView})
-            End Get
-        End Property
-
-        ''' <summary>
         ''' Adds a view; navigation reuses it for the given name.
         ''' </summary>
         Public Sub Add(view As Object, Optional viewName As String = Nothing)
             If _Views.Contains(view) Then Return
             _Views.Add(view)
             _ViewNames(view) = viewName
-        End Sub
-
-        Public Sub Remove(view As Object)
-            If view Is _ActiveView Then
-                _ActiveView = Nothing
-                SetIsActive(view, False)
-                RaiseActiveViewChanged()
-            End If
-            _Views.Remove(view)
-            _ViewNames.Remove(view)
         End Sub
 
         Public Sub Activate(view As Object)
@@ -90,15 +54,13 @@ Namespace Prism.Regions
             If previous IsNot Nothing Then
                 SetIsActive(previous, False)
                 Dim lifetime = TryCast(previous, IRegionMemberLifetime)
-                If lifetime IsNot Nothing AndAlso Not lifetime.KeepAlive Then Remove(previous)
+                If lifetime IsNot Nothing AndAlso Not lifetime.KeepAlive Then
+                    _Views.Remove(previous)
+                    _ViewNames.Remove(previous)
+                End If
             End If
             SetIsActive(view, True)
-            RaiseActiveViewChanged()
-        End Sub
-
-        Private Sub RaiseActiveViewChanged()
             RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(NameOf(ActiveView)))
-            RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(NameOf(ActiveViews)))
         End Sub
 
         ''' <summary>
@@ -128,7 +90,7 @@ Namespace Prism.Regions
                                                               End Sub)
                 End If
             Catch ex As Exception When Not reported
-                report(New NavigationResult(ex))
+                report(New NavigationResult(False))
             End Try
         End Sub
 
@@ -147,7 +109,7 @@ Namespace Prism.Regions
                 Activate(view)
                 result = New NavigationResult(True)
             Catch ex As Exception
-                result = New NavigationResult(ex)
+                result = New NavigationResult(False)
             End Try
             report(result)
         End Sub

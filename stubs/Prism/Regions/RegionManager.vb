@@ -78,11 +78,7 @@ Namespace Prism.Regions
         End Function
 
         Friend Function CreateNavigationTarget(name As String) As Object
-            Dim createTarget As Func(Of Object) = Nothing
-            If Not _NavigationTargets.TryGetValue(name, createTarget) Then
-                Throw New InvalidOperationException("No navigation target is registered under the name '" & name & "'.")
-            End If
-            Return createTarget()
+            Return _NavigationTargets(name)()
         End Function
 
     End Class
@@ -100,7 +96,7 @@ Namespace Prism.Regions
 
         Default Public ReadOnly Property Item(regionName As String) As Region
             Get
-                If Not _Regions.ContainsKey(regionName) Then _Regions.Add(regionName, New Region(regionName, _RegionManager))
+                If Not _Regions.ContainsKey(regionName) Then _Regions.Add(regionName, New Region(_RegionManager))
                 Return _Regions(regionName)
             End Get
         End Property
