@@ -403,7 +403,6 @@ Namespace ViewModels
         ''' The colour is read from the settings service on every get; the setter ignores the value.
         ''' </summary>
         <CaseDependsUpon("SRCase.ExcessiveRiskColour")>
-        <DependsUpon("SettingsService.ExcessiveRiskColour")>
         Public Property ExcessiveRiskColour() As String Implements ISummaryViewModel.ExcessiveRiskColour
             Get
                 Return _SettingsService.ExcessiveRiskColour
@@ -413,7 +412,6 @@ Namespace ViewModels
         End Property
 
         <CaseDependsUpon("SRCase.TolerableRiskColour")>
-        <DependsUpon("SettingsService.TolerableRiskColour")>
         Public Property TolerableRiskColour() As String Implements ISummaryViewModel.TolerableRiskColour
             Get
                 Return _SettingsService.TolerableRiskColour
@@ -423,7 +421,6 @@ Namespace ViewModels
         End Property
 
         <CaseDependsUpon("SRCase.ZeroRiskColour")>
-        <DependsUpon("SettingsService.ZeroRiskColour")>
         Public Property ZeroRiskColour() As String Implements ISummaryViewModel.ZeroRiskColour
             Get
                 Return _SettingsService.ZeroRiskColour

@@ -584,10 +584,7 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
             Return index
         End Function
 
-        Private Sub SetValue(Of T)(ByRef field As T, value As T, propertyName As String)
-            If Equals(field, value) Then Return
-            field = value
-            RaisePropertyChanged(propertyName)
+        Protected Overrides Sub OnValueChanged(propertyName As String)
             ChildChanged()
         End Sub
 

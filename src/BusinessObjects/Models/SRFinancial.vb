@@ -108,10 +108,7 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
             RaisePropertyChanged("AnnualSaving")
         End Sub
 
-        Private Sub SetValue(Of T)(ByRef field As T, value As T, propertyName As String)
-            If Equals(field, value) Then Return
-            field = value
-            RaisePropertyChanged(propertyName)
+        Protected Overrides Sub OnValueChanged(propertyName As String)
             RaisePropertyChanged("AnnualCostOfProtection")
             RaisePropertyChanged("AnnualSaving")
         End Sub

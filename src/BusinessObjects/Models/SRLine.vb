@@ -407,10 +407,7 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
             If _SRCase IsNot Nothing Then _SRCase.ChildChanged()
         End Sub
 
-        Private Sub SetValue(Of T)(ByRef field As T, value As T, propertyName As String)
-            If Equals(field, value) Then Return
-            field = value
-            RaisePropertyChanged(propertyName)
+        Protected Overrides Sub OnValueChanged(propertyName As String)
             For Each calculated In {"ConnectedRemoteStructure", "PLD", "PLI", "Cld", "Cli"}
                 RaisePropertyChanged(calculated)
             Next

@@ -96,10 +96,7 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
             End Get
         End Property
 
-        Private Sub SetValue(Of T)(ByRef field As T, value As T, propertyName As String)
-            If Equals(field, value) Then Return
-            field = value
-            RaisePropertyChanged(propertyName)
+        Protected Overrides Sub OnValueChanged(propertyName As String)
             If SRCase IsNot Nothing Then SRCase.ChildChanged()
         End Sub
 

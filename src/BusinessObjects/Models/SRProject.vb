@@ -153,10 +153,7 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
             Next
         End Sub
 
-        Private Sub SetValue(Of T)(ByRef field As T, value As T, propertyName As String)
-            If Equals(field, value) Then Return
-            field = value
-            RaisePropertyChanged(propertyName)
+        Protected Overrides Sub OnValueChanged(propertyName As String)
             If propertyName = "Standard" Then
                 For Each c In _Cases
                     c.RaisePropertyChanged("Standard")

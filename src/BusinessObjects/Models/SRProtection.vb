@@ -154,10 +154,7 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
 
 #End Region
 
-        Private Sub SetValue(Of T)(ByRef field As T, value As T, propertyName As String)
-            If Equals(field, value) Then Return
-            field = value
-            RaisePropertyChanged(propertyName)
+        Protected Overrides Sub OnValueChanged(propertyName As String)
             For Each calculated In {"None", "NonePTU", "PTU", "PTUb", "PTUc", "PTUd", "PA", "PAb", "PAc", "PAd", "PAe"}
                 RaisePropertyChanged(calculated)
             Next

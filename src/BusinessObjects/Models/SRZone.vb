@@ -735,10 +735,7 @@ Namespace Global.StrikeRisk.BusinessObjects.Models
 
 #End Region
 
-        Private Sub SetValue(Of T)(ByRef field As T, value As T, propertyName As String)
-            If Equals(field, value) Then Return
-            field = value
-            RaisePropertyChanged(propertyName)
+        Protected Overrides Sub OnValueChanged(propertyName As String)
             If _SRCase IsNot Nothing Then _SRCase.ChildChanged()
         End Sub
 

@@ -67,6 +67,20 @@ Namespace Global.StrikeRisk.Infrastructure.BaseClasses
         End Sub
 
         ''' <summary>
+        ''' Stores a model's own value when it differs and tells of the change; OnValueChanged then
+        ''' tells of what follows from it.
+        ''' </summary>
+        Protected Sub SetValue(Of T)(ByRef field As T, ByVal value As T, ByVal propertyName As String)
+            If Equals(field, value) Then Return
+            field = value
+            RaisePropertyChanged(propertyName)
+            OnValueChanged(propertyName)
+        End Sub
+
+        Protected Overridable Sub OnValueChanged(ByVal propertyName As String)
+        End Sub
+
+        ''' <summary>
         ''' Stores value in field when it differs, after telling the undo service the old and new
         ''' value under the property's name. With extendBatch a change-set batch is begun first;
         ''' the caller ends it (EndChangeSetBatch) once its dependent writes are done.
