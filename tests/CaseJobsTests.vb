@@ -111,6 +111,24 @@ Namespace Global.StrikeRisk.Tests
             Line.ConnectedRemoteStructure = SRCase.Structures(1)
             Assert.Equal(1, SRCase.Lines(0).ConnectedRemoteStructureIndex)
             Assert.True(SRCase.R1Indirect > indirect)
+            ' The primary structure can't be a line's far end; "None" clears the error.
+            Dim errors = CType(Line, ComponentModel.INotifyDataErrorInfo)
+            Assert.Null(errors.GetErrors("ConnectedRemoteStructure"))
+            Line.ConnectedRemoteStructure = SRCase.PrimaryStructure
+            Assert.NotEmpty(errors.GetErrors("ConnectedRemoteStructure"))
+            Line.ConnectedRemoteStructure = Line.RemoteStructures.Single(Function(s) s.Index = -1)
+            Assert.Null(errors.GetErrors("ConnectedRemoteStructure"))
+        End Sub
+
+        <Fact>
+        Public Sub AShapeChangeIsToldAndUndone()
+            Dim primary = _Case.StructuresViewModel.StructureViewModels(0)
+            Dim raised As New List(Of String)
+            AddHandler CType(primary, ComponentModel.INotifyPropertyChanged).PropertyChanged, Sub(sender, e) raised.Add(e.PropertyName)
+            primary.ShapeValue = 1
+            Assert.Contains("ShapeValue", raised)
+            Boot.GlobalCommands.UndoCommand.Execute(Nothing)
+            Assert.Equal(0, SRCase.PrimaryStructure.Shape)
         End Sub
 
         <Fact>

@@ -44,6 +44,7 @@ Namespace ViewModels
                 _SRCase.FlashDensityInputMode = value
 
                 RaisePropertyChanged(Function() FlashDensityInputMode)
+                RaisePropertyChanged(Function() Ng)
             End Set
         End Property
 
@@ -82,6 +83,7 @@ Namespace ViewModels
 
                 If SetPropertyValue(_SRCase.FlashDensity, value, Function() FlashDensity, _UndoService) Then
                     RaisePropertyChanged(Function() FlashDensity)
+                    RaisePropertyChanged(Function() Ng)
                 End If
             End Set
         End Property

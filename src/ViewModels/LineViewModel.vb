@@ -682,6 +682,7 @@ Namespace ViewModels
         End Property
 
         <Infrastructure.ModelProperty>
+        <CustomValidation(GetType(LineViewModel), "ConnectedRemoteStructureValidate")>
         Public Property ConnectedRemoteStructure As SRStructure Implements ILineViewModel.ConnectedRemoteStructure
             Get
 
@@ -750,6 +751,7 @@ Namespace ViewModels
         End Function
 
         <Infrastructure.ModelProperty>
+        <DependsUpon("SRLine.CoordinatedSpdSet")>
         Public ReadOnly Property ServiceEntranceSpdValues() As ObservableCollection(Of SRTableRow) Implements ILineViewModel.ServiceEntranceSpdValues
             Get
                 Dim _TableB3 As SRTable = _SRDataRepository.GetSRTable(Standard, "TableB3")

@@ -601,11 +601,9 @@ Namespace ViewModels
             End Get
             Set
                 If Me._SRStructure.Shape <> Value Then
-                    ' The undo entry and the change notification both use the name "Shape", not
-                    ' "ShapeValue", so listeners must watch "Shape".
-                    Me._UndoService.OnChanging(Me, "Shape", Me._SRStructure.Shape, Value)
+                    Me._UndoService.OnChanging(Me, NameOf(Me.ShapeValue), Me._SRStructure.Shape, Value)
                     Me._SRStructure.Shape = Value
-                    RaisePropertyChanged("Shape")
+                    RaisePropertyChanged(NameOf(Me.ShapeValue))
                 End If
             End Set
         End Property

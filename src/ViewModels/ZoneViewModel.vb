@@ -266,6 +266,7 @@ Namespace ViewModels
         ''' This reads a case-level value. The setter is empty, so a bound edit is dropped and the
         ''' shown value stays the case's.
         ''' </summary>
+        <DependsUpon("Zone.NumberOfPersonsInZone")>
         Public Property nt As Double Implements IZoneViewModel.nt
             Get
                 Return _srZone.SRCase.Nt
@@ -366,9 +367,9 @@ Namespace ViewModels
         End Property
 
         ''' <summary>
-        ''' This is the case-level total, read-only here. It changes only when the case itself
-        ''' changes.
+        ''' This is the case-level total, read-only here, told again when this zone's costs change.
         ''' </summary>
+        <DependsUpon("Zone.costCa"), DependsUpon("Zone.costCb"), DependsUpon("Zone.costCc"), DependsUpon("Zone.costCs")>
         Public ReadOnly Property costCt As Double Implements IZoneViewModel.costCt
             Get
                 Return _srZone.SRCase.costCt
@@ -557,6 +558,7 @@ Namespace ViewModels
             RaiseDependentPropertyChangedEvents("SRCase." & e.PropertyName)
         End Sub
 
+        <DependsUpon("Zone.ZoneLocation")>
         Public ReadOnly Property ruLabel As String Implements IZoneViewModel.ruLabel
             Get
                 ' Under standards 0 and 1, the label depends on the zone location row: index 0
