@@ -1,6 +1,8 @@
 Imports Unity
+Imports Unity.Resolution
 Imports StrikeRisk.BusinessObjects.Models
 Imports StrikeRisk.Infrastructure.Localisation
+Imports StrikeRisk.Modules.Core.Factories
 Imports StrikeRisk.Modules.Core.ViewModels
 Imports StrikeRisk.Resources.Enums
 
@@ -180,6 +182,15 @@ Namespace Global.StrikeRisk.Tests
             Dim section = added.LineSectionViewModels(0)
             section.PresenceOfTransformerSelectedItem = section.PresenceOfTransformerTable.GetRowFromIndex(1)
             Near(rv * 0.02 * 5, SRCase.Lines(1).R1RV)
+        End Sub
+
+        <Fact>
+        Public Sub ALineOfNoCaseFollowsItsSections()
+            Dim factory = Boot.Container.Resolve(Of IModelFactory)()
+            Dim line = factory.CreateLine()
+            Dim lineViewModel = Boot.Container.Resolve(Of ILineViewModel)(New ParameterOverride("SRLine", line), New ParameterOverride("StructuresViewModel", _Case.StructuresViewModel))
+            line.LineSections.Add(factory.CreateLineSection())
+            Assert.Equal(line.LineSections, lineViewModel.LineSectionViewModels.Select(Function(s) s.SRLineSection))
         End Sub
 
         <Fact>

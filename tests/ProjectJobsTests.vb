@@ -120,6 +120,13 @@ Namespace Global.StrikeRisk.Tests
             Assert.Equal(1, project.SelectedIndex)
             Assert.True(IsActive(project.CaseViewModels(1)))
             Assert.Equal(cases, project.CaseViewModels.Select(Function(c) c.SRCase))
+
+            project.SelectedIndex = 0
+            commands.RemoveCaseCommand.Execute(Nothing)
+            Assert.Equal({"Case 2"}, cases.Select(Function(c) c.CaseName))
+            Assert.Equal(0, project.SelectedIndex)
+            Assert.Same(cases(0), project.SelectedCase)
+            Assert.True(IsActive(project.CaseViewModels(0)))
         End Sub
 
     End Class

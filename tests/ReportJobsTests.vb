@@ -53,15 +53,15 @@ Namespace Global.StrikeRisk.Tests
             Dim project = NewProject()
             Dim srCase = project.SRProject.Cases(0)
             Dim details = FillRegion(Of IDetailsViewModel)("DetailsRegion", srCase)
-            Dim updates = 0
-            AddHandler details.ValuesUpdated, Sub() Interlocked.Increment(updates)
+            ' The bound table is filled on the thread of the edit (the view's), one update at a time.
+            Dim updates = 0, testThread = Thread.CurrentThread
+            AddHandler details.ValuesUpdated, Sub() If Thread.CurrentThread Is testThread Then updates += 1
             Dim rows = Function() details.DetailsDataTable.Rows.Cast(Of DataRow)().ToList()
-            Assert.True(WaitFor(Function() updates = 1))
             Assert.Equal(8, rows().Count)
 
             project.CaseViewModels(0).GeneralViewModel.ConsiderR4 = True
 
-            Assert.True(WaitFor(Function() updates = 2))
+            Assert.Equal(1, updates)
             Assert.Equal({"RA R1", "RB R1", "RC R1", "RM R1", "RA R4", "RB R4", "RC R4", "RM R4",
                           "RU R1", "RV R1", "RW R1", "RZ R1", "RU R4", "RV R4", "RW R4", "RZ R4"}, rows().Select(Function(r) CStr(r(2))))
             Assert.Equal(5, details.DetailsDataTable.Columns.Count)

@@ -119,15 +119,25 @@ Namespace Global.StrikeRisk.Tests
         End Sub
 
         <Fact>
-        Public Sub MissingFileAndFileOfAnotherTypeShowTheirMessageAndOpenNothing()
+        Public Sub MissingDamagedAndOtherFilesShowTheirMessageAndOpenNothing()
             Dim home = ActiveView
             Dim other = Path.Combine(Folder, "notes.txt")
             IO.File.WriteAllText(other, "not a project")
+            Dim damaged = Path.Combine(Folder, "damaged.srpx")
+            IO.File.WriteAllText(damaged, "<SRProject><Cases>")
+            ' A legacy project whose case file is damaged.
+            Dim srp = Path.Combine(Folder, "Legacy.srp")
+            IO.File.WriteAllText(srp, "<SR1Project><CaseReferences><SR1CaseReference><Path>one.xml</Path></SR1CaseReference></CaseReferences></SR1Project>")
+            IO.File.WriteAllText(Path.Combine(Folder, "one.xml"), "<SR1Case><Name>")
 
             Boot.CoreViewModel.TryOpenProject(Path.Combine(Folder, "missing.srpx"))
             Boot.CoreViewModel.TryOpenProject(other)
+            Boot.CoreViewModel.TryOpenProject(damaged)
+            Boot.CoreViewModel.TryOpenProject(srp)
+            Boot.CoreViewModel.TrySampleProject(damaged)
 
-            Assert.Equal({CoreString("CoreViewModel_FileNotFoundCaption"), CoreString("CoreViewModel_ErrorOpeningCaption")}, Captions)
+            Dim errorOpening = CoreString("CoreViewModel_ErrorOpeningCaption")
+            Assert.Equal({CoreString("CoreViewModel_FileNotFoundCaption"), errorOpening, errorOpening, errorOpening, errorOpening}, Captions)
             Assert.Same(home, ActiveView)
             Assert.Empty(Boot.Container.Resolve(Of IMRUService)().MRUList)
         End Sub

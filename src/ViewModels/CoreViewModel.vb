@@ -130,7 +130,7 @@ Public Class CoreViewModel
                 End If
             End If
         Catch ex As Exception
-
+            _MessageBoxService.Show(Replace(_ErrorOpeningMessage, "<fileToOpen>", fileToOpen), _ErrorOpeningCaption, GenericMessageBoxButton.Ok, GenericMessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -167,21 +167,19 @@ Public Class CoreViewModel
                             _MessageBoxService.Show(Replace(_ErrorOpeningMessage, "<fileToOpen>", fileToOpen), _ErrorOpeningCaption, GenericMessageBoxButton.Ok, GenericMessageBoxIcon.Error)
                             Exit Sub
                     End Select
-                    ' The file is added to the recent list before cleaning and navigation. A
-                    ' failure after this point still leaves the entry, and the outer Catch
-                    ' swallows the error without a message.
-                    _MRUService.AddMRUItem(fileToOpen)
                     ' Cleaning uses the project's own Standard after loading, which is 0 for
                     ' legacy imports.
                     StrikeRisk.Modules.Core.Helpers.ProjectCleaner.CleanProject(_SRDataRepository, _project, _project.Standard)
                     NavigateToProject(_project)
+                    ' The file is added to the recent list once it has opened.
+                    _MRUService.AddMRUItem(fileToOpen)
                     PublishProjectOpenEvent(_project)
                 Else
                     _MessageBoxService.Show(Replace(_FileNotFoundMessage, "<fileToOpen>", fileToOpen), _FileNotFoundCaption, GenericMessageBoxButton.Ok, GenericMessageBoxIcon.Error)
                 End If
             End If
         Catch ex As Exception
-
+            _MessageBoxService.Show(Replace(_ErrorOpeningMessage, "<fileToOpen>", fileToOpen), _ErrorOpeningCaption, GenericMessageBoxButton.Ok, GenericMessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -520,9 +518,8 @@ Public Class CoreViewModel
     Private Sub ImportVersion5(ByVal SR1Project As SR1Project, ByVal Project As SRProject, ByVal basePath As String)
         ' The current directory is switched to the legacy project's folder because case reference
         ' paths are opened with FileInfo, which resolves relative paths against the current
-        ' directory. The directory is restored after the Try block. Every exception is swallowed,
-        ' so it is also restored on failure, but the project keeps whatever cases were added
-        ' before the error.
+        ' directory. The directory is restored in Finally; an error reaches the caller, which
+        ' opens nothing.
         Dim _oldDirectory As String = System.IO.Directory.GetCurrentDirectory()
         Try
             IO.Directory.SetCurrentDirectory(basePath)
@@ -724,10 +721,10 @@ Public Class CoreViewModel
                 End If
             Next
         Catch ex As Exception
-
+            Throw ex
+        Finally
+            IO.Directory.SetCurrentDirectory(_oldDirectory)
         End Try
-        ' This runs after the Try block on every path, because the Catch never rethrows.
-        IO.Directory.SetCurrentDirectory(_oldDirectory)
 
     End Sub
 

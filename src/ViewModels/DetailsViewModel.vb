@@ -275,8 +275,8 @@ Namespace ViewModels
         End Sub
 
         ''' <summary>
-        ''' Async Sub, so callers do not wait. The table work runs through Task.Run on a thread-pool
-        ''' thread, and its result is discarded.
+        ''' Async Sub whose result is discarded. The table work runs on the calling (UI) thread, so
+        ''' two updates never write the bound table at once.
         ''' </summary>
         Private Async Sub UpdateView(Optional InitaliseTable As Boolean = False)
             Await UpdateValuesAsync(InitaliseTable)
@@ -284,7 +284,7 @@ Namespace ViewModels
         End Sub
 
         Private Async Function UpdateValuesAsync(Optional InitaliseTable As Boolean = False) As Task(Of Integer)
-            Return Await Task.Run(Function() UpdateValues(InitaliseTable))
+            Return Await Task.FromResult(UpdateValues(InitaliseTable))
         End Function
 
         ''' <summary>

@@ -457,10 +457,10 @@ Namespace ViewModels
 
             Try
                 AddHandler _SRLine.PropertyChanged, AddressOf SRLine_PropertyChanged
+                AddHandler _SRLine.LineSections.CollectionChanged, AddressOf LineSections_CollectionChanged
+                ' A line of no case throws here, after its own handlers are attached.
                 AddHandler _SRLine.SRCase.PropertyChanged, AddressOf SRCase_PropertyChanged
                 AddHandler _SRLine.SRCase.Structures.CollectionChanged, AddressOf Structures_CollectionChanged
-
-                AddHandler _SRLine.LineSections.CollectionChanged, AddressOf LineSections_CollectionChanged
 
             Catch ex As Exception
 

@@ -427,7 +427,7 @@ Namespace ViewModels
         ''' The selection is moved off the case before it is removed from the project. CanRemove
         ''' requires at least two cases, so another case always exists to select. When a later case
         ''' is removed, for example index 2, selection moves to 1, and that case keeps its index
-        ''' after the removal.
+        ''' after the removal. When case 0 is removed, the case selected at 1 moves down to 0.
         ''' </summary>
         Private Sub RemoveCaseCommandDelegate()
 
@@ -453,6 +453,7 @@ Namespace ViewModels
 
                 ' Remove the case from the Project
                 _SRProject.Cases.RemoveAt(aSelectedIndex)
+                If aSelectedIndex = 0 Then SelectedIndex = 0
 
             End If
 
