@@ -31,6 +31,10 @@ Namespace Global.StrikeRisk.Tests
             Boot.GlobalCommands.CloseCommand.Execute(Nothing)
             Assert.Empty(Captions)
             Assert.IsType(Of HomeViewModel)(ActiveView)
+
+            ' The new command with no template opens a project of the default standard.
+            Boot.CoreViewModel.TryNewProject()
+            Assert.Equal(SR_STANDARD.BS_EN_STD, Assert.IsType(Of ProjectViewModel)(ActiveView).SRProject.Standard)
         End Sub
 
         <Fact>

@@ -202,9 +202,9 @@ Public Class CoreViewModel
     Public Sub TryNewProject(Optional ByVal template As String = "") Implements ICoreViewModel.TryNewProject
         Try
             If CanNewProjectCommandDelegate() Then
-                ' template must be numeric text for an SR_STANDARD value. CInt of the default
-                ' empty string throws InvalidCastException, which is rethrown to the caller.
-                Dim _Project As SRProject = CreateNewProject(GetProjectName(), CInt(template))
+                ' template is numeric text for an SR_STANDARD value; the default empty template
+                ' takes CreateNewProject's default standard.
+                Dim _Project As SRProject = If(template = "", CreateNewProject(GetProjectName()), CreateNewProject(GetProjectName(), CInt(template)))
 
                 NavigateToProject(_Project)
                 PublishProjectNewEvent(_Project)

@@ -436,6 +436,8 @@ Namespace ViewModels
                 _DetailsDataTable.EndLoadData()
                 Return -1
             Catch e As Exception
+                ' A failed pass still ends the load, so the table is not left in load mode.
+                _DetailsDataTable?.EndLoadData()
                 Return 0
             End Try
         End Function

@@ -224,7 +224,7 @@ Namespace ViewModels
 
         Private ProjectCloseEventToken As SubscriptionToken
         Private SaveProjectEventToken As SubscriptionToken
-        Private ReadOnly SaveProjectAsEventToken As SubscriptionToken
+        Private SaveProjectAsEventToken As SubscriptionToken
 
         Private Sub SubscribeToEvents()
             'Subscribe to Events
@@ -300,7 +300,7 @@ Namespace ViewModels
                 If SaveProjectAsEventToken IsNot Nothing Then
                     saveProjectAsEvent.Unsubscribe(SaveProjectAsEventToken)
                 End If
-                SaveProjectEventToken = saveProjectAsEvent.Subscribe(AddressOf OnSaveProjectAsEvent,
+                SaveProjectAsEventToken = saveProjectAsEvent.Subscribe(AddressOf OnSaveProjectAsEvent,
                                                                      ThreadOption.UIThread, False)
 
             Catch ex As Exception

@@ -139,7 +139,7 @@ Namespace ViewModels
                     TryUpdateCaseViewModelActivationStatus(aOldindex, False)
                     TryUpdateCaseViewModelActivationStatus(_SelectedIndex, MyBase.IsActive)
 
-                    PublishCaseSelectedEvent(_SRProject.Cases(_SelectedIndex))
+                    If _SelectedIndex > -1 Then PublishCaseSelectedEvent(_SRProject.Cases(_SelectedIndex))
 
                     ' Raise property changed so that properties like SelectedCase are updated
                     RaisePropertyChanged(Function() Me.SelectedIndex)

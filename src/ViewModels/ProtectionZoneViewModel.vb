@@ -385,15 +385,15 @@ Namespace ViewModels
         End Sub
 
         ''' <summary>
-        ''' All three hooks sit in one Try. If SRCase is Nothing, the first line throws and the zone
-        ''' and protection handlers are never attached.
+        ''' All three hooks sit in one Try. If SRCase is Nothing, the last line throws, after the
+        ''' zone and protection handlers are attached.
         ''' </summary>
         Private Sub Addhandlers()
 
             Try
-                AddHandler _SRZone.SRCase.PropertyChanged, AddressOf SRCase_PropertyChanged
                 AddHandler _SRZone.PropertyChanged, AddressOf SRZone_PropertyChanged
                 AddHandler _SRZone.Protection.PropertyChanged, AddressOf SRProtection_PropertyChanged
+                AddHandler _SRZone.SRCase.PropertyChanged, AddressOf SRCase_PropertyChanged
             Catch ex As Exception
 
             End Try

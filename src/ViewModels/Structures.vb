@@ -325,8 +325,9 @@ Namespace ViewModels
                 'Let the undo service know about collection manipulation
                 _UndoService.OnCollectionChanged(Me, "Structures", _SRCase.Structures, e)
 
-                _UndoService.EndChangeSetBatch()
             Catch ex As Exception
+            Finally
+                _UndoService.EndChangeSetBatch()
             End Try
 
             ' Outside the Try so the remove command is re-evaluated after every collection change,

@@ -354,9 +354,8 @@ Namespace ViewModels
         End Sub 'OnCaseSelectedEvent
 
         ''' <summary>
-        ''' UpdateSummary hands back control at its first Await, before the figures are recomputed,
-        ''' so the refresh raised next reports the figures as they stood; the new values follow with
-        ''' the change events UpdateSummary raises once its work finishes.
+        ''' UpdateSummary recomputes the figures and raises their change events before it returns,
+        ''' so the refresh raised next reports the new figures too.
         ''' </summary>
         Private Sub OnPropertyChangedEvent(msg As PropertyChangedEventMessage)
 
@@ -446,7 +445,7 @@ Namespace ViewModels
         <DependsUpon("SRCase")>
         Public ReadOnly Property CaseName() As String
             Get
-                Return _SRCase.CaseName
+                Return _SRCase?.CaseName
             End Get
         End Property
 
@@ -463,28 +462,28 @@ Namespace ViewModels
         <CaseDependsUpon("SRCase.ConsiderR1")>
         Public ReadOnly Property ConsiderR1() As Boolean Implements ISummaryViewModel.ConsiderR1
             Get
-                Return _SRCase.ConsiderR1
+                Return _SRCase IsNot Nothing AndAlso _SRCase.ConsiderR1
             End Get
         End Property
 
         <CaseDependsUpon("SRCase.ConsiderR2")>
         Public ReadOnly Property ConsiderR2() As Boolean Implements ISummaryViewModel.ConsiderR2
             Get
-                Return _SRCase.ConsiderR2
+                Return _SRCase IsNot Nothing AndAlso _SRCase.ConsiderR2
             End Get
         End Property
 
         <CaseDependsUpon("SRCase.ConsiderR3")>
         Public ReadOnly Property ConsiderR3() As Boolean Implements ISummaryViewModel.ConsiderR3
             Get
-                Return _SRCase.ConsiderR3
+                Return _SRCase IsNot Nothing AndAlso _SRCase.ConsiderR3
             End Get
         End Property
 
         <CaseDependsUpon("SRCase.ConsiderR4")>
         Public ReadOnly Property ConsiderR4() As Boolean Implements ISummaryViewModel.ConsiderR4
             Get
-                Return _SRCase.ConsiderR4
+                Return _SRCase IsNot Nothing AndAlso _SRCase.ConsiderR4
             End Get
         End Property
 
@@ -557,9 +556,8 @@ Namespace ViewModels
 
 
         ''' <summary>
-        ''' This is an Async Sub, so callers carry on at the first Await and any exception ends
-        ''' here. The dependent change events are raised only after the background update has
-        ''' finished, back on the calling context.
+        ''' This is an Async Sub, so any exception ends here. The dependent change events are raised
+        ''' once the update has finished, on the calling context.
         ''' </summary>
         Private Async Sub UpdateSummary()
 
@@ -579,13 +577,13 @@ Namespace ViewModels
         End Sub 'UpdateSummary
 
         ''' <summary>
-        ''' UpdateView runs on a thread-pool thread. It only writes _Summary, and bindings are told
-        ''' of the change after the Await in UpdateSummary, not from this thread.
+        ''' UpdateView runs on the calling (UI) thread, so two updates never write _Summary at once,
+        ''' and bindings are told of the change after the Await in UpdateSummary.
         ''' </summary>
         Private Async Function UpdateViewAsync() As Task(Of Integer)
 
             'Returns when task is complete
-            Return Await Task.Run(Function() UpdateView())
+            Return Await Task.FromResult(UpdateView())
 
         End Function
 

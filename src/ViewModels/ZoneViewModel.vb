@@ -538,11 +538,11 @@ Namespace ViewModels
 
         Private Sub Addhandlers()
             Try
-                ' If SRCase is Nothing, the first AddHandler throws, and the zone's own
-                ' PropertyChanged handler is then never attached either. The exception is
-                ' swallowed, so construction continues without change forwarding.
-                AddHandler _srZone.SRCase.PropertyChanged, AddressOf SRCase_PropertyChanged
+                ' If SRCase is Nothing, the case's AddHandler throws after the zone's own
+                ' PropertyChanged handler is attached. The exception is swallowed, so
+                ' construction continues without the case's change forwarding.
                 AddHandler _srZone.PropertyChanged, AddressOf SRZone_PropertyChanged
+                AddHandler _srZone.SRCase.PropertyChanged, AddressOf SRCase_PropertyChanged
                 AddHandler _srZone.SRCase.Zones.CollectionChanged, AddressOf Zones_CollectionChanged
             Catch ex As Exception
 
