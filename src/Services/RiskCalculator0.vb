@@ -26,16 +26,12 @@ Namespace Services
 #Region "Intermediate Impact Variables"
 
     Public Function Ai(c As SRCase) As Double Implements IRiskCalculator.Ai
-      Dim ai_ As Double
       ' An empty collection sums to 0.
-      ai_ = Aggregate l In c.Lines Into Sum(Ai(l))
-      Return ai_
+      Return Aggregate l In c.Lines Into Sum(Ai(l))
     End Function
 
     Public Function Ai(l As SRLine) As Double Implements IRiskCalculator.Ai
-      Dim ai_ As Double
-      ai_ = Aggregate ls In l.LineSections Into Sum(Ai(ls))
-      Return ai_
+      Return Aggregate ls In l.LineSections Into Sum(Ai(ls))
     End Function
 
     ''' <summary>
@@ -70,20 +66,14 @@ Namespace Services
     ''' RZ.
     ''' </summary>
     Public Function R1(c As SRCase) As Double Implements IRiskCalculator.R1
-      Dim r1_ As Double
-      r1_ = R1Direct(c) + R1Indirect(c)
-      Return r1_
+      Return R1Direct(c) + R1Indirect(c)
     End Function
 
     Public Function R1Direct(c As SRCase) As Double Implements IRiskCalculator.R1Direct
-      Dim r1_ As Double
-      r1_ = R1RA(c) + R1RB(c) + R1RC(c)
-      Return r1_
+      Return R1RA(c) + R1RB(c) + R1RC(c)
     End Function
     Public Function R1Indirect(c As SRCase) As Double Implements IRiskCalculator.R1Indirect
-      Dim r1_ As Double
-      r1_ = R1RM(c) + R1RU(c) + R1RV(c) + R1RW(c) + R1RZ(c)
-      Return r1_
+      Return R1RM(c) + R1RU(c) + R1RV(c) + R1RW(c) + R1RZ(c)
     End Function
 
 #End Region
@@ -91,47 +81,31 @@ Namespace Services
 #Region "RxR1 Summations"
 
     Public Function R1RA(c As SRCase) As Double Implements IRiskCalculator.R1RA
-      Dim r1ra_ As Double
-      r1ra_ = Aggregate z In c.Zones Into Sum(RAR1(z))
-      Return r1ra_
+      Return Aggregate z In c.Zones Into Sum(RAR1(z))
     End Function
 
     Public Function R1RB(c As SRCase) As Double Implements IRiskCalculator.R1RB
-      Dim r1rb_ As Double
-      r1rb_ = Aggregate z In c.Zones Into Sum(RBR1(z))
-      Return r1rb_
+      Return Aggregate z In c.Zones Into Sum(RBR1(z))
     End Function
     Public Function R1RC(c As SRCase) As Double Implements IRiskCalculator.R1RC
-      Dim r1rc_ As Double
-      r1rc_ = Aggregate z In c.Zones Into Sum(RCR1(z))
-      Return r1rc_
+      Return Aggregate z In c.Zones Into Sum(RCR1(z))
     End Function
     Public Function R1RM(c As SRCase) As Double Implements IRiskCalculator.R1RM
-      Dim r1rm_ As Double
-      r1rm_ = Aggregate z In c.Zones Into Sum(RMR1(z))
-      Return r1rm_
+      Return Aggregate z In c.Zones Into Sum(RMR1(z))
     End Function
     Public Function R1RU(c As SRCase) As Double Implements IRiskCalculator.R1RU
-      Dim r1ru_ As Double
       ' Each line component sums over every line and, within each line, over every zone of the
       ' case. An inside zone therefore contributes once per line.
-      r1ru_ = Aggregate l In c.Lines Into Sum(R1RU(l))
-      Return r1ru_
+      Return Aggregate l In c.Lines Into Sum(R1RU(l))
     End Function
     Public Function R1RV(c As SRCase) As Double Implements IRiskCalculator.R1RV
-      Dim r1rv_ As Double
-      r1rv_ = Aggregate l In c.Lines Into Sum(R1RV(l))
-      Return r1rv_
+      Return Aggregate l In c.Lines Into Sum(R1RV(l))
     End Function
     Public Function R1RW(c As SRCase) As Double Implements IRiskCalculator.R1RW
-      Dim r1rw_ As Double
-      r1rw_ = Aggregate l In c.Lines Into Sum(R1RW(l))
-      Return r1rw_
+      Return Aggregate l In c.Lines Into Sum(R1RW(l))
     End Function
     Public Function R1RZ(c As SRCase) As Double Implements IRiskCalculator.R1RZ
-      Dim r1rz_ As Double
-      r1rz_ = Aggregate l In c.Lines Into Sum(R1RZ(l))
-      Return r1rz_
+      Return Aggregate l In c.Lines Into Sum(R1RZ(l))
     End Function
 
 #End Region
@@ -154,8 +128,7 @@ Namespace Services
     Public Function ND(s As SRStructure) As Double Implements IRiskCalculator.ND
       ' Cd always comes from the case's primary structure, whatever structure is passed in.
       ' Example: Ng 4, Ad 10,000 and Cd 1 give 4 * 10,000 * 1 * 1e-6 = 0.04.
-      Dim ND_ = Ng(s.SRCase) * Ad(s) * s.SRCase.PrimaryStructure.Cd * (10 ^ -6)
-      Return ND_
+      Return Ng(s.SRCase) * Ad(s) * s.SRCase.PrimaryStructure.Cd * (10 ^ -6)
     End Function
 
     Public Function LAR1(z As SRZone) As Double Implements IRiskCalculator.LAR1
@@ -220,18 +193,15 @@ Namespace Services
 
 
     Public Function Nt(c As SRCase) As Integer Implements IRiskCalculator.Nt
-      Dim Nt_ As Integer
       ' Integer total across all zones, regardless of zone location.
-      Nt_ = Aggregate z In c.Zones Into Sum(z.NumberOfPersonsInZone)
-      Return Nt_
+      Return Aggregate z In c.Zones Into Sum(z.NumberOfPersonsInZone)
     End Function
 
     Public Function PA(p As SRProtection) As Double Implements IRiskCalculator.PA
       ' Product of four reduction factors. Physical restrictions set PAe to 0 and so PA to 0,
       ' whatever else is set. Example: insulation plus warning notices give 0.01 * 1 * 0.1 * 1 =
       ' 0.001.
-      Dim PA_ = 1 * PAb(p) * PAc(p) * PAd(p) * PAe(p)
-      Return PA_
+      Return 1 * PAb(p) * PAc(p) * PAd(p) * PAe(p)
     End Function
 
     Public Function PAb(p As SRProtection) As Double Implements IRiskCalculator.PAb
@@ -294,25 +264,17 @@ Namespace Services
 
 #Region "RU"
     Public Function R1RU(l As SRLine) As Double Implements IRiskCalculator.R1RU
-      Dim r1ru_ As Double
-      r1ru_ = Aggregate z In l.SRCase.Zones Into Sum(RUR1(z, l))
-      Return r1ru_
+      Return Aggregate z In l.SRCase.Zones Into Sum(RUR1(z, l))
     End Function
 
     Public Function R1RV(l As SRLine) As Double Implements IRiskCalculator.R1RV
-      Dim r1rv_ As Double
-      r1rv_ = Aggregate z In l.SRCase.Zones Into Sum(RVR1(z, l))
-      Return r1rv_
+      Return Aggregate z In l.SRCase.Zones Into Sum(RVR1(z, l))
     End Function
     Public Function R1RW(l As SRLine) As Double Implements IRiskCalculator.R1RW
-      Dim r1rw_ As Double
-      r1rw_ = Aggregate z In l.SRCase.Zones Into Sum(RWR1(z, l))
-      Return r1rw_
+      Return Aggregate z In l.SRCase.Zones Into Sum(RWR1(z, l))
     End Function
     Public Function R1RZ(l As SRLine) As Double Implements IRiskCalculator.R1RZ
-      Dim r1rz_ As Double
-      r1rz_ = Aggregate z In l.SRCase.Zones Into Sum(RZR1(z, l))
-      Return r1rz_
+      Return Aggregate z In l.SRCase.Zones Into Sum(RZR1(z, l))
     End Function
     Public Function RCR1(z As SRZone) As Double Implements IRiskCalculator.RCR1
       Dim rcr1_ As Double
@@ -364,9 +326,7 @@ Namespace Services
       Return ndaa
     End Function
     Public Function NL(l As SRLine) As Double Implements IRiskCalculator.NL
-      Dim NL_ As Double
-      NL_ = Aggregate ls In l.LineSections Into Sum(NL(ls))
-      Return NL_
+      Return Aggregate ls In l.LineSections Into Sum(NL(ls))
     End Function
 
     ''' <summary>
@@ -384,11 +344,9 @@ Namespace Services
     End Function
 
     Public Function NL(ls As SRLineSection) As Double Implements IRiskCalculator.NL
-      Dim NL_ As Double
       ' Sums over sections as Ng * Al * Cdc * Ct * 1e-6, with Cdc taken from the line and Ct from
       ' the section. A line with no sections gives 0.
-      NL_ = Ng(ls.SRLine.SRCase) * Al(ls) * ls.SRLine.Cdc * ls.Ct * 10 ^ -6
-      Return NL_
+      Return Ng(ls.SRLine.SRCase) * Al(ls) * ls.SRLine.Cdc * ls.Ct * 10 ^ -6
     End Function
 
     ''' <summary>
@@ -473,11 +431,9 @@ Namespace Services
 
 #Region "PMS"
     Public Function KMS(z As SRZone, l As SRLine) As Double Implements IRiskCalculator.KMS
-      Dim KMS_ As Double
       ' The factors are multiplied, so any zero factor forces KMS to 0 and PMS to its 0.0001
       ' floor.
-      KMS_ = z.SRCase.KS1 * z.KS2 * l.KS3 * KS4(l)
-      Return KMS_
+      Return z.SRCase.KS1 * z.KS2 * l.KS3 * KS4(l)
     End Function
     ''' <summary>
     ''' Maps KMS onto a continuous piecewise-linear curve. Each band covers (lower, upper], and
@@ -545,9 +501,7 @@ Namespace Services
     ''' Example: UW 2.5 gives 1.5 / 2.5 = 0.6.
     ''' </summary>
     Public Function KS4(l As SRLine) As Double Implements IRiskCalculator.KS4
-      Dim KS4_ As Double
-      KS4_ = 1.5 / l.UW
-      Return KS4_
+      Return 1.5 / l.UW
     End Function
     ''' <summary>
     ''' Area within a 250 band around the footprint: 500 * side is 2 * 250 * side, and 62,500 * pi
@@ -631,9 +585,7 @@ Namespace Services
     End Function
 
     Public Function NI(l As SRLine) As Double Implements IRiskCalculator.NI
-      Dim NI_ As Double
-      NI_ = Aggregate ls In l.LineSections Into Sum(NI(ls))
-      Return NI_
+      Return Aggregate ls In l.LineSections Into Sum(NI(ls))
     End Function
     Public Overridable Function PV(l As SRLine) As Double Implements IRiskCalculator.PV
       Dim PV_ As Double
@@ -665,10 +617,8 @@ Namespace Services
     End Function
 
     Public Function NI(ls As SRLineSection) As Double Implements IRiskCalculator.NI
-      Dim NI_ As Double
       ' Same form as NL, but uses Ai and the case's CE in place of Al and the line's Cdc.
-      NI_ = Ng(ls.SRCase) * Ai(ls) * ls.SRCase.CE * ls.Ct * 10 ^ -6
-      Return NI_
+      Return Ng(ls.SRCase) * Ai(ls) * ls.SRCase.CE * ls.Ct * 10 ^ -6
     End Function
 
     ''' <summary>
@@ -693,65 +643,47 @@ Namespace Services
     ''' Loss of public service. Unlike R1 it has no RA and no RU term.
     ''' </summary>
     Public Function R2(c As SRCase) As Double Implements IRiskCalculator.R2
-      Dim r2_ As Double
-      r2_ = R2Direct(c) + R2Indirect(c)
-      Return r2_
+      Return R2Direct(c) + R2Indirect(c)
     End Function
 
 
     Public Function R2Direct(c As SRCase) As Double Implements IRiskCalculator.R2Direct
-      Dim r2_ As Double
-      r2_ = R2RB(c) + R2RC(c)
-      Return r2_
+      Return R2RB(c) + R2RC(c)
     End Function
 
 
     Public Function R2Indirect(c As SRCase) As Double Implements IRiskCalculator.R2Indirect
-      Dim r2_ As Double
-      r2_ = R2RM(c) + R2RV(c) + R2RW(c) + R2RZ(c)
-      Return r2_
+      Return R2RM(c) + R2RV(c) + R2RW(c) + R2RZ(c)
     End Function
 
 
     Public Function R2RB(c As SRCase) As Double Implements IRiskCalculator.R2RB
-      Dim r2rb_ As Double
-      r2rb_ = Aggregate z In c.Zones Into Sum(RBR2(z))
-      Return r2rb_
+      Return Aggregate z In c.Zones Into Sum(RBR2(z))
     End Function
 
 
     Public Function R2RC(c As SRCase) As Double Implements IRiskCalculator.R2RC
-      Dim r2rc_ As Double
-      r2rc_ = Aggregate z In c.Zones Into Sum(RCR2(z))
-      Return r2rc_
+      Return Aggregate z In c.Zones Into Sum(RCR2(z))
     End Function
 
 
     Public Function R2RM(c As SRCase) As Double Implements IRiskCalculator.R2RM
-      Dim r2rm_ As Double
-      r2rm_ = Aggregate z In c.Zones Into Sum(RMR2(z))
-      Return r2rm_
+      Return Aggregate z In c.Zones Into Sum(RMR2(z))
     End Function
 
 
     Public Function R2RV(c As SRCase) As Double Implements IRiskCalculator.R2RV
-      Dim r2rv_ As Double
-      r2rv_ = Aggregate l In c.Lines Into Sum(R2RV(l))
-      Return r2rv_
+      Return Aggregate l In c.Lines Into Sum(R2RV(l))
     End Function
 
 
     Public Function R2RW(c As SRCase) As Double Implements IRiskCalculator.R2RW
-      Dim r2rw_ As Double
-      r2rw_ = Aggregate l In c.Lines Into Sum(R2RW(l))
-      Return r2rw_
+      Return Aggregate l In c.Lines Into Sum(R2RW(l))
     End Function
 
 
     Public Function R2RZ(c As SRCase) As Double Implements IRiskCalculator.R2RZ
-      Dim r2rz_ As Double
-      r2rz_ = Aggregate l In c.Lines Into Sum(R2RZ(l))
-      Return r2rz_
+      Return Aggregate l In c.Lines Into Sum(R2RZ(l))
     End Function
 
 
@@ -802,22 +734,16 @@ Namespace Services
 #End Region
 
     Public Function R2RV(l As SRLine) As Double Implements IRiskCalculator.R2RV
-      Dim r2rv_ As Double
-      r2rv_ = Aggregate z In l.SRCase.Zones Into Sum(RVR2(z, l))
-      Return r2rv_
+      Return Aggregate z In l.SRCase.Zones Into Sum(RVR2(z, l))
     End Function
 
     Public Function R2RW(l As SRLine) As Double Implements IRiskCalculator.R2RW
-      Dim r2rw_ As Double
-      r2rw_ = Aggregate z In l.SRCase.Zones Into Sum(RWR2(z, l))
-      Return r2rw_
+      Return Aggregate z In l.SRCase.Zones Into Sum(RWR2(z, l))
     End Function
 
 
     Public Function R2RZ(l As SRLine) As Double Implements IRiskCalculator.R2RZ
-      Dim r2rz_ As Double
-      r2rz_ = Aggregate z In l.SRCase.Zones Into Sum(RZR2(z, l))
-      Return r2rz_
+      Return Aggregate z In l.SRCase.Zones Into Sum(RZR2(z, l))
     End Function
 
 
@@ -884,42 +810,30 @@ Namespace Services
     ''' Loss of heritage. Only RB and RV contribute.
     ''' </summary>
     Public Function R3(c As SRCase) As Double Implements IRiskCalculator.R3
-      Dim r3_ As Double
-      r3_ = R3Direct(c) + R3Indirect(c)
-      Return r3_
+      Return R3Direct(c) + R3Indirect(c)
     End Function
 
 
     Public Function R3Direct(c As SRCase) As Double Implements IRiskCalculator.R3Direct
-      Dim r3_ As Double
-      r3_ = R3RB(c)
-      Return r3_
+      Return R3RB(c)
     End Function
 
     Public Function R3Indirect(c As SRCase) As Double Implements IRiskCalculator.R3Indirect
-      Dim r3_ As Double
-      r3_ = R3RV(c)
-      Return r3_
+      Return R3RV(c)
     End Function
 
 
     Public Function R3RB(c As SRCase) As Double Implements IRiskCalculator.R3RB
-      Dim r3rb_ As Double
-      r3rb_ = Aggregate z In c.Zones Into Sum(RBR3(z))
-      Return r3rb_
+      Return Aggregate z In c.Zones Into Sum(RBR3(z))
     End Function
 
 
     Public Function R3RV(c As SRCase) As Double Implements IRiskCalculator.R3RV
-      Dim r3rv_ As Double
-      r3rv_ = Aggregate l In c.Lines Into Sum(R3RV(l))
-      Return r3rv_
+      Return Aggregate l In c.Lines Into Sum(R3RV(l))
     End Function
 
     Public Function R3RV(l As SRLine) As Double Implements IRiskCalculator.R3RV
-      Dim r3rv_ As Double
-      r3rv_ = Aggregate z In l.SRCase.Zones Into Sum(RVR3(z, l))
-      Return r3rv_
+      Return Aggregate z In l.SRCase.Zones Into Sum(RVR3(z, l))
     End Function
 
     Public Function RBR3(z As SRZone) As Double Implements IRiskCalculator.RBR3
@@ -981,96 +895,66 @@ Namespace Services
     ''' factors.
     ''' </summary>
     Public Function R4(c As SRCase) As Double Implements IRiskCalculator.R4
-      Dim r4_ As Double
-      r4_ = R4Direct(c) + R4Indirect(c)
-      Return r4_
+      Return R4Direct(c) + R4Indirect(c)
     End Function
 
     Public Function R4Direct(c As SRCase) As Double Implements IRiskCalculator.R4Direct
-      Dim r4_ As Double
-      r4_ = R4RA(c) + R4RB(c) + R4RC(c)
-      Return r4_
+      Return R4RA(c) + R4RB(c) + R4RC(c)
     End Function
 
     Public Function R4Indirect(c As SRCase) As Double Implements IRiskCalculator.R4Indirect
-      Dim r4_ As Double
-      r4_ = R4RM(c) + R4RU(c) + R4RV(c) + R4RW(c) + R4RZ(c)
-      Return r4_
+      Return R4RM(c) + R4RU(c) + R4RV(c) + R4RW(c) + R4RZ(c)
     End Function
 
     Public Function R4RA(c As SRCase) As Double Implements IRiskCalculator.R4RA
-      Dim r4ra_ As Double
-      r4ra_ = Aggregate z In c.Zones Into Sum(RAR4(z))
-      Return r4ra_
+      Return Aggregate z In c.Zones Into Sum(RAR4(z))
     End Function
 
     Public Function R4RB(c As SRCase) As Double Implements IRiskCalculator.R4RB
-      Dim r4rb_ As Double
-      r4rb_ = Aggregate z In c.Zones Into Sum(RBR4(z))
-      Return r4rb_
+      Return Aggregate z In c.Zones Into Sum(RBR4(z))
     End Function
 
     Public Function R4RC(c As SRCase) As Double Implements IRiskCalculator.R4RC
-      Dim r4rc_ As Double
-      r4rc_ = Aggregate z In c.Zones Into Sum(RCR4(z))
-      Return r4rc_
+      Return Aggregate z In c.Zones Into Sum(RCR4(z))
     End Function
 
     Public Function R4RM(c As SRCase) As Double Implements IRiskCalculator.R4RM
-      Dim r4rm_ As Double
-      r4rm_ = Aggregate z In c.Zones Into Sum(RMR4(z))
-      Return r4rm_
+      Return Aggregate z In c.Zones Into Sum(RMR4(z))
     End Function
 
     Public Function R4RU(c As SRCase) As Double Implements IRiskCalculator.R4RU
-      Dim r4ru_ As Double
-      r4ru_ = Aggregate l In c.Lines Into Sum(R4RU(l))
-      Return r4ru_
+      Return Aggregate l In c.Lines Into Sum(R4RU(l))
     End Function
 
     Public Function R4RU(l As SRLine) As Double Implements IRiskCalculator.R4RU
-      Dim r4ru_ As Double
-      r4ru_ = Aggregate z In l.SRCase.Zones Into Sum(RUR4(z, l))
-      Return r4ru_
+      Return Aggregate z In l.SRCase.Zones Into Sum(RUR4(z, l))
     End Function
 
     Public Function R4RV(c As SRCase) As Double Implements IRiskCalculator.R4RV
-      Dim r4rv_ As Double
-      r4rv_ = Aggregate l In c.Lines Into Sum(R4RV(l))
-      Return r4rv_
+      Return Aggregate l In c.Lines Into Sum(R4RV(l))
     End Function
 
 
     Public Function R4RV(l As SRLine) As Double Implements IRiskCalculator.R4RV
-      Dim r4rv_ As Double
-      r4rv_ = Aggregate z In l.SRCase.Zones Into Sum(RVR4(z, l))
-      Return r4rv_
+      Return Aggregate z In l.SRCase.Zones Into Sum(RVR4(z, l))
     End Function
 
     Public Function R4RW(c As SRCase) As Double Implements IRiskCalculator.R4RW
-      Dim r4rw_ As Double
-      r4rw_ = Aggregate l In c.Lines Into Sum(R4RW(l))
-      Return r4rw_
+      Return Aggregate l In c.Lines Into Sum(R4RW(l))
     End Function
 
 
     Public Function R4RW(l As SRLine) As Double Implements IRiskCalculator.R4RW
-      Dim r4rw_ As Double
-      r4rw_ = Aggregate z In l.SRCase.Zones Into Sum(RWR4(z, l))
-      Return r4rw_
+      Return Aggregate z In l.SRCase.Zones Into Sum(RWR4(z, l))
     End Function
 
 
     Public Function R4RZ(c As SRCase) As Double Implements IRiskCalculator.R4RZ
-      Dim r4rz_ As Double
-      r4rz_ = Aggregate l In c.Lines Into Sum(R4RZ(l))
-      Return r4rz_
+      Return Aggregate l In c.Lines Into Sum(R4RZ(l))
     End Function
 
     Public Function R4RZ(l As SRLine) As Double Implements IRiskCalculator.R4RZ
-      Dim r4rz_ As Double
-      r4rz_ = Aggregate z In l.SRCase.Zones Into Sum(RZR4(z, l))
-      Return r4rz_
+      Return Aggregate z In l.SRCase.Zones Into Sum(RZR4(z, l))
     End Function
 
 #End Region
