@@ -19,11 +19,11 @@ Namespace Factories
         ''' ICaseViewModel, or the override is not applied.
         ''' </summary>
         Public Function CreateCaseViewModel(SRCase As SRCase) As ICaseViewModel Implements ICaseViewModelFactory.CreateCaseViewModel
-            Dim resolverOverride = New List(Of ResolverOverride)()
-            resolverOverride.Add(New ParameterOverride("SRCase", SRCase))
+            Dim resolverOverrides = New List(Of ResolverOverride)()
+            resolverOverrides.Add(New ParameterOverride("SRCase", SRCase))
 
             ' A new child container is created on every call and is not kept here.
-            Return _Container.CreateChildContainer().Resolve(Of ICaseViewModel)(resolverOverride.ToArray())
+            Return _Container.CreateChildContainer().Resolve(Of ICaseViewModel)(resolverOverrides.ToArray())
         End Function
     End Class
 End Namespace

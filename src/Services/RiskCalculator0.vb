@@ -312,10 +312,10 @@ Namespace Services
     ''' and the line's risk is still computed.
     ''' </summary>
     Public Function NDa(l As SRLine) As Double Implements IRiskCalculator.NDa
-      Dim ndaa As Double
+      Dim NDa_ As Double
       Try
         If Not (IsNothing(l.ConnectedRemoteStructure)) Then
-          ndaa = NDa(l.ConnectedRemoteStructure)
+          NDa_ = NDa(l.ConnectedRemoteStructure)
         Else
           Return 0
         End If
@@ -323,7 +323,7 @@ Namespace Services
       Catch ex As Exception
         Return 0
       End Try
-      Return ndaa
+      Return NDa_
     End Function
     Public Function NL(l As SRLine) As Double Implements IRiskCalculator.NL
       Return Aggregate ls In l.LineSections Into Sum(NL(ls))
@@ -442,24 +442,24 @@ Namespace Services
     ''' </summary>
     Public Function PMS(z As SRZone, l As SRLine) As Double Implements IRiskCalculator.PMS
       Dim PMS_ As Double
-      Dim v1 As Double = KMS(z, l)
+      Dim KMS_ As Double = KMS(z, l)
       ' Above 0.15 the curve keeps rising and is not capped, so KMS 0.5 gives 1.04. PM(z, l) then
       ' takes the smaller of this and PSPDc.
-      If v1 > 0.15 Then
+      If KMS_ > 0.15 Then
         PMS_ = 0.4 * KMS(z, l) + 0.84
-      ElseIf v1 > 0.07 OrElse v1 = 0.15 Then
+      ElseIf KMS_ > 0.07 OrElse KMS_ = 0.15 Then
         PMS_ = 5 * KMS(z, l) + 0.15
-      ElseIf v1 > 0.035 OrElse v1 = 0.07 Then
+      ElseIf KMS_ > 0.035 OrElse KMS_ = 0.07 Then
         PMS_ = 11.429 * KMS(z, l) - 0.3
-      ElseIf v1 > 0.021 OrElse v1 = 0.035 Then
+      ElseIf KMS_ > 0.021 OrElse KMS_ = 0.035 Then
         PMS_ = 6.4286 * KMS(z, l) - 0.125
-      ElseIf v1 > 0.016 OrElse v1 = 0.021 Then
+      ElseIf KMS_ > 0.016 OrElse KMS_ = 0.021 Then
         PMS_ = KMS(z, l) - 0.011
-      ElseIf v1 > 0.015 OrElse v1 = 0.016 Then
+      ElseIf KMS_ > 0.015 OrElse KMS_ = 0.016 Then
         PMS_ = 2 * KMS(z, l) - 0.027
-      ElseIf v1 > 0.014 OrElse v1 = 0.015 Then
+      ElseIf KMS_ > 0.014 OrElse KMS_ = 0.015 Then
         PMS_ = 2 * KMS(z, l) - 0.027
-      ElseIf v1 > 0.013 OrElse v1 = 0.014 Then
+      ElseIf KMS_ > 0.013 OrElse KMS_ = 0.014 Then
         PMS_ = 0.9 * KMS(z, l) - 0.0116
       Else
         PMS_ = 0.0001
@@ -473,22 +473,22 @@ Namespace Services
     ''' </summary>
     Private Function PMS1(z As SRZone, l As SRLine) As Double
       Dim PMS_ As Double
-      Dim v1 As Double = KMS(z, l)
-      If v1 > 0.15 Then
+      Dim KMS_ As Double = KMS(z, l)
+      If KMS_ > 0.15 Then
         PMS_ = 1
-      ElseIf v1 > 0.07 OrElse v1 = 0.15 Then
+      ElseIf KMS_ > 0.07 OrElse KMS_ = 0.15 Then
         PMS_ = 0.9
-      ElseIf v1 > 0.035 OrElse v1 = 0.07 Then
+      ElseIf KMS_ > 0.035 OrElse KMS_ = 0.07 Then
         PMS_ = 0.5
-      ElseIf v1 > 0.021 OrElse v1 = 0.035 Then
+      ElseIf KMS_ > 0.021 OrElse KMS_ = 0.035 Then
         PMS_ = 0.1
-      ElseIf v1 > 0.016 OrElse v1 = 0.021 Then
+      ElseIf KMS_ > 0.016 OrElse KMS_ = 0.021 Then
         PMS_ = 0.01
-      ElseIf v1 > 0.015 OrElse v1 = 0.016 Then
+      ElseIf KMS_ > 0.015 OrElse KMS_ = 0.016 Then
         PMS_ = 0.005
-      ElseIf v1 > 0.014 OrElse v1 = 0.015 Then
+      ElseIf KMS_ > 0.014 OrElse KMS_ = 0.015 Then
         PMS_ = 0.003
-      ElseIf v1 > 0.013 OrElse v1 = 0.014 Then
+      ElseIf KMS_ > 0.013 OrElse KMS_ = 0.014 Then
         PMS_ = 0.001
       Else
         PMS_ = 0.0001
@@ -571,11 +571,11 @@ Namespace Services
       If z.ZoneLocation = ZoneLocations.InsideStructure Then
         ' NI - NL goes negative when the line's own collection area outweighs the area around it.
         ' The clamp keeps RZ from ever lowering the total.
-        Dim v1 As Double = (NI(l) - NL(l)) * PZ(l) * LZR1(z)
-        If v1 < 0 Then
+        Dim RZ_ As Double = (NI(l) - NL(l)) * PZ(l) * LZR1(z)
+        If RZ_ < 0 Then
           RZR1_ = 0
         Else
-          RZR1_ = v1
+          RZR1_ = RZ_
         End If
 
       Else
@@ -781,11 +781,11 @@ Namespace Services
       Dim RZR2_ As Double
       If z.ZoneLocation = ZoneLocations.InsideStructure Then
         ' Same clamp as RZR1, so RZ never subtracts from R2.
-        Dim v1 As Double = (NI(l) - NL(l)) * PZ(l) * LZR2(z)
-        If v1 < 0 Then
+        Dim RZ_ As Double = (NI(l) - NL(l)) * PZ(l) * LZR2(z)
+        If RZ_ < 0 Then
           RZR2_ = 0
         Else
-          RZR2_ = v1
+          RZR2_ = RZ_
         End If
 
       Else
@@ -1034,11 +1034,11 @@ Namespace Services
       Dim RZR4_ As Double
       If z.ZoneLocation = ZoneLocations.InsideStructure Then
         ' Same clamp as RZR1, so RZ never subtracts from R4.
-        Dim v1 As Double = (NI(l) - NL(l)) * PZ(l) * LZR4(z)
-        If v1 < 0 Then
+        Dim RZ_ As Double = (NI(l) - NL(l)) * PZ(l) * LZR4(z)
+        If RZ_ < 0 Then
           RZR4_ = 0
         Else
-          RZR4_ = v1
+          RZR4_ = RZ_
         End If
 
       Else

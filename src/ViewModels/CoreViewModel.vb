@@ -108,8 +108,8 @@ Public Class CoreViewModel
                 Dim _file As New System.IO.FileInfo(fileToOpen)
                 If _file.Exists = True Then
                     Dim _project As SRProject = _ModelFactory.CreateProject(0)
-                    Dim _isStandardOrLegacy As String = UCase(_file.Extension)
-                    Select Case _isStandardOrLegacy
+                    Dim _extension As String = UCase(_file.Extension)
+                    Select Case _extension
                         Case ".SRPX"
                             _ProjectXmlSerializer.Deserialize(_project, fileToOpen)
                             ' A sample keeps only its file name as Path, not the full sample path.
@@ -147,8 +147,8 @@ Public Class CoreViewModel
                 If _file.Exists = True Then
                     Dim _project As SRProject = _ModelFactory.CreateProject(0)
                     ' The extension is upper-cased so that the match is case-insensitive.
-                    Dim _isStandardOrLegacy As String = UCase(_file.Extension)
-                    Select Case _isStandardOrLegacy
+                    Dim _extension As String = UCase(_file.Extension)
+                    Select Case _extension
                         Case ".SRP"
                             Dim _version5Project As New SR1Project()
                             _SR1ProjectXmlSerializer.Deserialize(_version5Project, fileToOpen)
@@ -378,8 +378,8 @@ Public Class CoreViewModel
     Private Sub OptionsCommandDelegate()
         Try
             ' A new options view is built on every call and shown modally. Errors are swallowed.
-            Dim _about As New StrikeRisk.Views.OptionsView(New OptionsViewModel(_SettingsService, _OpenFileDialogService, _ResourceManagerService), _SettingsService)
-            _about.ShowDialog()
+            Dim _optionsView As New StrikeRisk.Views.OptionsView(New OptionsViewModel(_SettingsService, _OpenFileDialogService, _ResourceManagerService), _SettingsService)
+            _optionsView.ShowDialog()
         Catch ex As Exception
 
         End Try
@@ -798,8 +798,8 @@ Public Class CoreViewModel
 
     Private Sub PublishProjectOpenEvent(ByVal Project As SRProject)
         Try
-            Dim _ModuleManagerState As New ProjectOpenEventMessage(Project)
-            Me._EventAggregator.GetEvent(Of ProjectOpenEvent).Publish(_ModuleManagerState)
+            Dim _message As New ProjectOpenEventMessage(Project)
+            Me._EventAggregator.GetEvent(Of ProjectOpenEvent).Publish(_message)
         Catch ex As Exception
 
         End Try
@@ -807,8 +807,8 @@ Public Class CoreViewModel
 
     Private Sub PublishProjectNewEvent(ByVal Project As SRProject)
         Try
-            Dim _ModuleManagerState As New ProjectNewEventMessage(Project)
-            Me._EventAggregator.GetEvent(Of ProjectNewEvent).Publish(_ModuleManagerState)
+            Dim _message As New ProjectNewEventMessage(Project)
+            Me._EventAggregator.GetEvent(Of ProjectNewEvent).Publish(_message)
         Catch ex As Exception
 
         End Try

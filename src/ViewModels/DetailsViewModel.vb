@@ -135,15 +135,15 @@ Namespace ViewModels
 
         Private Sub SubscribeToCaseSelectedEvent()
             Try
-                Dim casSelectedEvent = _EventAggregator.GetEvent(Of CaseSelectedEvent)
+                Dim caseSelectedEvent = _EventAggregator.GetEvent(Of CaseSelectedEvent)
                 ' Removes any earlier subscription first, so calling this again does not deliver
                 ' each event twice.
                 If CaseSelectedEventToken IsNot Nothing Then
-                    casSelectedEvent.Unsubscribe(CaseSelectedEventToken)
+                    caseSelectedEvent.Unsubscribe(CaseSelectedEventToken)
                 End If
                 ' Delivered on the UI thread. False means Prism holds only a weak reference to
                 ' this subscriber, so the subscription does not keep the view model alive.
-                CaseSelectedEventToken = casSelectedEvent.Subscribe(AddressOf OnCaseSelectedEvent, ThreadOption.UIThread, False)
+                CaseSelectedEventToken = caseSelectedEvent.Subscribe(AddressOf OnCaseSelectedEvent, ThreadOption.UIThread, False)
             Catch ex As Exception
 
             End Try

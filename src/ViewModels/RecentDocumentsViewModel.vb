@@ -133,10 +133,10 @@ Namespace ViewModels
                 Dim SamplesPath As String = Path.Combine(Application.StartupPath, "Samples")
 
                 Dim directoryInfo As DirectoryInfo = New DirectoryInfo(SamplesPath)
-                Dim result As FileInfo = Nothing
+                Dim sampleFile As FileInfo = Nothing
 
-                For Each result In directoryInfo.GetFiles("*.SRPX")
-                    _SampleViewModels.Add(_sampleViewModelFactory.CreateSampleViewModel(result.FullName))
+                For Each sampleFile In directoryInfo.GetFiles("*.SRPX")
+                    _SampleViewModels.Add(_sampleViewModelFactory.CreateSampleViewModel(sampleFile.FullName))
                 Next
 
                 RaisePropertyChanged(Function() SampleViewModels)
