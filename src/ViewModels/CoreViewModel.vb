@@ -107,7 +107,7 @@ Public Class CoreViewModel
             If CanOpenProjectCommandDelegate() = True Then
                 Dim _file As New System.IO.FileInfo(fileToOpen)
                 If _file.Exists = True Then
-                    Dim _project As SRProject = _ModelFactory.CreateProject(0)
+                    Dim _project As SRProject = _ModelFactory.CreateProject(SR_STANDARD.BS_EN_STD)
                     Dim _extension As String = UCase(_file.Extension)
                     Select Case _extension
                         Case ".SRPX"
@@ -145,7 +145,7 @@ Public Class CoreViewModel
             If CanOpenProjectCommandDelegate() = True Then
                 Dim _file As New System.IO.FileInfo(fileToOpen)
                 If _file.Exists = True Then
-                    Dim _project As SRProject = _ModelFactory.CreateProject(0)
+                    Dim _project As SRProject = _ModelFactory.CreateProject(SR_STANDARD.BS_EN_STD)
                     ' The extension is upper-cased so that the match is case-insensitive.
                     Dim _extension As String = UCase(_file.Extension)
                     Select Case _extension
@@ -527,7 +527,7 @@ Public Class CoreViewModel
             ' so that the result contains only imported items and none of the factory defaults.
             Project.Cases.Clear()
             With SR1Project
-                Project.Standard = 0
+                Project.Standard = SR_STANDARD.BS_EN_STD
                 Project.Name = .Name
                 ' The legacy text holds the two characters backslash and n rather than a real line
                 ' break. VB does not treat "\n" as an escape, so this replaces that literal pair.
@@ -547,7 +547,7 @@ Public Class CoreViewModel
                 If (_file.Exists = True) Then
                     _SR1CaseXmlSerializer.Deserialize(_version5Case, _file.FullName)
                     ' Case 0 from the factory is the template for every imported case.
-                    Dim _standard6Case As SRCase = _ModelFactory.CreateCase(0)
+                    Dim _standard6Case As SRCase = _ModelFactory.CreateCase(SR_STANDARD.BS_EN_STD)
 
                     With _standard6Case
                         .Structures.Clear()
@@ -566,13 +566,13 @@ Public Class CoreViewModel
                         _standard6Case.CaseName = .Name
                         _standard6Case.CaseNote = Replace(.Notes, "\n", vbNewLine)
                         ' Shield comes in as a legacy number and is stored as an integer index.
-                        _standard6Case.StructureShieldValue = CInt(.Shield)
+                        _standard6Case.StructureShieldValue = .Shield
                         If _standard6Case.StructureShieldValue = 8 Then _standard6Case.Ks1 = .Ks1
-                        _standard6Case.LightningProtectionSystem = CInt(.Protection.TableB2)
+                        _standard6Case.LightningProtectionSystem = .Protection.TableB2
                         Dim _singleZoneCultural As Boolean = .SingleZoneCultural
                         Dim _singleZoneService As Boolean = .SingleZoneService
                         _standard6Case.Title = .Title
-                        Dim _totalPersons As Double = CDbl(.TotalPersons)
+                        Dim _totalPersons As Double = .TotalPersons
                     End With
 
                     ' ENVIRONMENT LOAD DATA DETECTED HERE
@@ -599,13 +599,13 @@ Public Class CoreViewModel
                         _standard6Environment.FlashDensity = _flashDensity * 10
 
                         _standard6Environment.Rho = .Rho
-                        _tableA1b = CInt(.TableA1b)
-                        _standard6Environment.ServiceLineDensity = CInt(.TableA4)
+                        _tableA1b = .TableA1b
+                        _standard6Environment.ServiceLineDensity = .TableA4
                     End With
 
                     ' STRUCTURES DATA DETECTED HERE
                     For Each Version5Structure As SR1Structure In _version5Case.Structures
-                        Dim _standard6Structure As SRStructure = _ModelFactory.CreateStructure(0)
+                        Dim _standard6Structure As SRStructure = _ModelFactory.CreateStructure(SR_STANDARD.BS_EN_STD)
                         With Version5Structure
                             _standard6Structure.Dimension1 = .Dimension1
                             _standard6Structure.Dimension2 = .Dimension2
@@ -626,8 +626,8 @@ Public Class CoreViewModel
 
                     ' LINES DATA DETECTED HERE
                     For Each Version5Line As SR1Line In _version5Case.Lines
-                        Dim _standard6Line As SRLine = _ModelFactory.CreateLine(0)
-                        ' CreateLine(0) must return a line with at least one section, because
+                        Dim _standard6Line As SRLine = _ModelFactory.CreateLine(SR_STANDARD.BS_EN_STD)
+                        ' CreateLine must return a line with at least one section, because
                         ' every legacy line value that belongs to a section is written into
                         ' section 0 only.
                         Dim _lineSection As SRLineSection = _standard6Line.LineSections(0)
@@ -637,7 +637,7 @@ Public Class CoreViewModel
                             _lineSection.LengthOfLine = .Lc
                             ' The remote structure number is shifted down by one, so legacy 1
                             ' becomes index 0 and legacy 0 becomes -1.
-                            _standard6Line.ConnectedRemoteStructureIndex = CInt(.RemoteStructure - 1)
+                            _standard6Line.ConnectedRemoteStructureIndex = .RemoteStructure - 1
                             _standard6Line.LocationRelativeToSurroundings = .TableA1c
                             _lineSection.TypeOfServiceToTheStructure = .TableA2
                             _lineSection.PresenceOfTransformer = .TableA3
@@ -650,8 +650,8 @@ Public Class CoreViewModel
                             ' PSPD values are looked up from the repository by the legacy TableB3
                             ' indexes with standard 0, as well as being stored as the raw indexes
                             ' above.
-                            _standard6Line.PSPDe = _SRDataRepository.GetValueFromIndex(0, "TableB3", CInt(.TableB3))
-                            _standard6Line.PSPDc = _SRDataRepository.GetValueFromIndex(0, "TableB3", CInt(.TableB3b))
+                            _standard6Line.PSPDe = _SRDataRepository.GetValueFromIndex(SR_STANDARD.BS_EN_STD, "TableB3", .TableB3)
+                            _standard6Line.PSPDc = _SRDataRepository.GetValueFromIndex(SR_STANDARD.BS_EN_STD, "TableB3", .TableB3b)
 
                         End With
 
@@ -659,7 +659,7 @@ Public Class CoreViewModel
                     Next
 
                     For Each Version5Zone As SR1Zone In _version5Case.Zones
-                        Dim _standard6Zone As SRZone = _ModelFactory.CreateZone(0)
+                        Dim _standard6Zone As SRZone = _ModelFactory.CreateZone(SR_STANDARD.BS_EN_STD)
                         With Version5Zone
                             _standard6Zone.Identification = .Identification
                             _standard6Zone.Lf1 = .Lf1
@@ -667,7 +667,7 @@ Public Class CoreViewModel
                             _standard6Zone.Lf3 = .Lf3
                             _standard6Zone.Lo1 = .Lo1
                             _standard6Zone.Lo2 = .Lo2
-                            _standard6Zone.ZoneLocation = CInt(.Location)
+                            _standard6Zone.ZoneLocation = .Location
                             _standard6Zone.Lt1 = .Lt1
                             ' Each protection flag is set only when the legacy probability equals
                             ' that exact value. Otherwise the flag keeps whatever CreateZone gave
@@ -681,29 +681,29 @@ Public Class CoreViewModel
                             ' Ks2 is copied only for shield value 6. For any other shield the zone
                             ' keeps the factory value.
                             If _standard6Zone.ShieldAtZoneBoundary = 6 Then _standard6Zone.Ks2 = .Ks2
-                            _standard6Zone.TypeOfSoilOrFloor = CInt(.TableC2)
-                            _standard6Zone.FireProtectionSystem = CInt(.TableC3)
-                            _standard6Zone.RiskOfFireOrPhysicalDamage = CInt(.TableC4)
-                            _standard6Zone.L1DueToSpecialHazard = CInt(.TableC5a)
-                            _standard6Zone.L1DueToStepAndTouchVoltage = CInt(.TableC1a)
+                            _standard6Zone.TypeOfSoilOrFloor = .TableC2
+                            _standard6Zone.FireProtectionSystem = .TableC3
+                            _standard6Zone.RiskOfFireOrPhysicalDamage = .TableC4
+                            _standard6Zone.L1DueToSpecialHazard = .TableC5a
+                            _standard6Zone.L1DueToStepAndTouchVoltage = .TableC1a
                             ' Legacy TableC1b indexes below 38 are copied unchanged, 38 becomes
                             ' 39, and anything above 38 becomes 38.
                             Select Case .TableC1b
                                 Case Is < 38
-                                    _standard6Zone.L1DueToFireOrPhysicalDamage = CInt(.TableC1b)
+                                    _standard6Zone.L1DueToFireOrPhysicalDamage = .TableC1b
                                 Case 38
                                     _standard6Zone.L1DueToFireOrPhysicalDamage = 39
                                 Case Else
                                     _standard6Zone.L1DueToFireOrPhysicalDamage = 38
                             End Select
-                            _standard6Zone.L1DueToOvervoltage = CInt(.TableC1c)
-                            _standard6Zone.L2DueToFireOrPhysicalDamage = CInt(.TableC6a)
-                            _standard6Zone.L2DueToOvervoltage = CInt(.TableC6b)
-                            _standard6Zone.L3DueToFireOrPhysicalDamage = CInt(.TableC6c)
-                            _standard6Zone.L4DueToSpecialHazard = CInt(.TableC5b)
-                            _standard6Zone.L4DueToStepAndTouchVoltage = CInt(.TableC7c)
-                            _standard6Zone.L4DueToFireOrPhysicalDamage = CInt(.TableC7a)
-                            _standard6Zone.L4DueToOvervoltage = CInt(.TableC7b)
+                            _standard6Zone.L1DueToOvervoltage = .TableC1c
+                            _standard6Zone.L2DueToFireOrPhysicalDamage = .TableC6a
+                            _standard6Zone.L2DueToOvervoltage = .TableC6b
+                            _standard6Zone.L3DueToFireOrPhysicalDamage = .TableC6c
+                            _standard6Zone.L4DueToSpecialHazard = .TableC5b
+                            _standard6Zone.L4DueToStepAndTouchVoltage = .TableC7c
+                            _standard6Zone.L4DueToFireOrPhysicalDamage = .TableC7a
+                            _standard6Zone.L4DueToOvervoltage = .TableC7b
 
                             _standard6Zone.LOSS0 = .LOSS0
                             _standard6Zone.LOSS1 = .LOSS1

@@ -443,19 +443,19 @@ Namespace ViewModels
         End Function
 
         ''' <summary>
-        ''' The value is kept only when ZoneLocation is 0. Any other location gives DBNull, which
+        ''' The value is kept only when ZoneLocation is InsideStructure. Any other location gives DBNull, which
         ''' leaves the cell empty; this works because the zone columns are typed Double.
         ''' </summary>
         Private Function NullIfExternal(Value As Double, ZoneLocation As Integer) As Object
-            Return If(ZoneLocation = 0, Value, DBNull.Value)
+            Return If(ZoneLocation = StrikeRisk.BusinessObjects.ZoneLocations.InsideStructure, Value, DBNull.Value)
         End Function
 
         ''' <summary>
-        ''' This is the reverse of NullIfExternal. The value is blanked only when ZoneLocation is 0
+        ''' This is the reverse of NullIfExternal. The value is blanked only when ZoneLocation is InsideStructure
         ''' and Standard is below 2, and is kept in every other case.
         ''' </summary>
         Private Function NullIfInternal(Value As Double, ZoneLocation As Integer) As Object
-            Return If(ZoneLocation = 0 And Standard < 2, DBNull.Value, Value)
+            Return If(ZoneLocation = StrikeRisk.BusinessObjects.ZoneLocations.InsideStructure And Standard < 2, DBNull.Value, Value)
         End Function
 
         Private Sub SettingChanged(Setting As String)

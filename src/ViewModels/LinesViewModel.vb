@@ -164,10 +164,10 @@ Public Class LinesViewModel
     Private ReadOnly Property Standard As SR_STANDARD
         Get
             Try
-                ' Falls back to 0 when the case has no project.
+                ' Falls back to BS_EN_STD when the case has no project.
                 Return _SRCase.SRProject.Standard
             Catch ex As Exception
-                Return 0
+                Return SR_STANDARD.BS_EN_STD
             End Try
         End Get
     End Property

@@ -496,7 +496,7 @@ Namespace ViewModels
         End Function
 
         ''' <summary>
-        ''' If the stored value cannot be converted to SR_STANDARD, the enum value 0 is used
+        ''' If the stored value cannot be converted to SR_STANDARD, BS_EN_STD is used
         ''' instead.
         ''' </summary>
         Private ReadOnly Property Standard As SR_STANDARD
@@ -504,7 +504,7 @@ Namespace ViewModels
                 Try
                     Return CType(_SRProject.Standard, SR_STANDARD)
                 Catch ex As Exception
-                    Return CType(0, SR_STANDARD)
+                    Return SR_STANDARD.BS_EN_STD
                 End Try
             End Get
         End Property

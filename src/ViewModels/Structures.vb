@@ -222,8 +222,8 @@ Namespace ViewModels
                 Try
                     Return CType(_SRCase.SRProject.Standard, SR_STANDARD)
                 Catch ex As Exception
-                    ' Any failure reading the project's standard gives 0.
-                    Return 0
+                    ' Any failure reading the project's standard gives BS_EN_STD.
+                    Return SR_STANDARD.BS_EN_STD
                 End Try
 
             End Get

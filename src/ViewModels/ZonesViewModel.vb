@@ -148,8 +148,7 @@ Public Class ZonesViewModel
             Try
                 Return CType(_SRCase.SRProject.Standard, SR_STANDARD)
             Catch ex As Exception
-                ' Nothing converts to the enum's zero value.
-                Return Nothing
+                Return SR_STANDARD.BS_EN_STD
             End Try
         End Get
     End Property
