@@ -58,6 +58,7 @@ Namespace Global.StrikeRisk.Tests
             AddHandler details.ValuesUpdated, Sub() If Thread.CurrentThread Is testThread Then updates += 1
             Dim rows = Function() details.DetailsDataTable.Rows.Cast(Of DataRow)().ToList()
             Assert.Equal(8, rows().Count)
+            Assert.Equal("Component", details.DetailsDataTable.Columns(2).ColumnName)
 
             project.CaseViewModels(0).GeneralViewModel.ConsiderR4 = True
 

@@ -51,6 +51,7 @@ Namespace ViewModels
                 _ResourceManagerService = ResourceManagerService
                 _SettingsService = SettingsService
                 _RegionManager = RegionManager
+                InitaliseResourceStrings()
                 ' The initial case comes from the DetailsRegion context. Any failure here or in
                 ' the later setup steps is caught and ignored, leaving the view model partly set
                 ' up.
@@ -59,8 +60,6 @@ Namespace ViewModels
                 SubscribeToEvents()
 
                 AddHandler _SettingsService.SettingChanged, AddressOf SettingChanged
-
-                InitaliseResourceStrings()
             Catch ex As Exception
             End Try
         End Sub
